@@ -1,11 +1,6 @@
 Partial Public Class Accueil
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' ANSI entry point: the strings are marshalled as ANSI.
-    ''' </summary>
-    Private Declare Ansi Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
-
     Private Sub ToutRenuméroterToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ToutRenuméroterToolStripMenuItem1.Click
         Renumerotation.ShowDialog()
     End Sub

@@ -108,6 +108,8 @@ Partial Public Class Accueil
         For Col = 1 To MonnaieDataGridView.ColumnCount - 1
             TexteEnTete = MonnaieDataGridView.Columns(Col).HeaderText
             wFont = MonnaieDataGridView.Columns(Col).InheritedStyle.Font
+            ' Mono leaves a column's inherited font empty: the grid's own is the one it inherits.
+            If wFont Is Nothing Then wFont = MonnaieDataGridView.DefaultCellStyle.Font
             TailleTexte = TextRenderer.MeasureText(TexteEnTete, wFont).Width
             ' This adds ten pixels of margin: a 60 px header gives 70, which is used only if the
             ' column is narrower.

@@ -1566,7 +1566,6 @@ Partial Class Accueil
         '
         Me.PaysBindingSource2.DataMember = "Pays"
         Me.PaysBindingSource2.DataSource = Me.MonnaieDBDataSet
-        Me.PaysBindingSource2.Sort = "Pays"
         '
         'DevisesComboBox
         '
@@ -1618,7 +1617,6 @@ Partial Class Accueil
         '
         Me.MatièreBindingSource.DataMember = "Matière"
         Me.MatièreBindingSource.DataSource = Me.MonnaieDBDataSet
-        Me.MatièreBindingSource.Sort = "Matière"
         '
         'CouleurComboBox
         '
@@ -2325,13 +2323,11 @@ Partial Class Accueil
         '
         Me.CategorieBindingSource.DataMember = "Categorie"
         Me.CategorieBindingSource.DataSource = Me.MonnaieDBDataSet
-        Me.CategorieBindingSource.Sort = "Categorie"
         '
         'EtatBindingSource
         '
         Me.EtatBindingSource.DataMember = "Etat"
         Me.EtatBindingSource.DataSource = Me.MonnaieDBDataSet
-        Me.EtatBindingSource.Sort = "Etat"
         '
         'CheckBoxPercee
         '
@@ -2982,8 +2978,12 @@ Partial Class Accueil
         CType(Me.MonnaieBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.MonnaieDBDataSet, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.PaysBindingSource2, System.ComponentModel.ISupportInitialize).EndInit()
+        ' Mono's BindingSource refuses a Sort set before EndInit.
+        Me.PaysBindingSource2.Sort = "Pays"
         CType(Me.DevisesBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.MatièreBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        ' Mono's BindingSource refuses a Sort set before EndInit.
+        Me.MatièreBindingSource.Sort = "Matière"
         CType(Me.CouleurBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.MonnaieDataGridView, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.DevisesBindingSource1, System.ComponentModel.ISupportInitialize).EndInit()
@@ -2995,7 +2995,11 @@ Partial Class Accueil
         CType(Me.DateBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.PaysBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.CategorieBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        ' Mono's BindingSource refuses a Sort set before EndInit.
+        Me.CategorieBindingSource.Sort = "Categorie"
         CType(Me.EtatBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        ' Mono's BindingSource refuses a Sort set before EndInit.
+        Me.EtatBindingSource.Sort = "Etat"
         Me.StatusStrip1.ResumeLayout(False)
         Me.StatusStrip1.PerformLayout()
         CType(Me.SequenceBindingSource, System.ComponentModel.ISupportInitialize).EndInit()

@@ -1,5 +1,40 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frm_Navigateur
     Inherits System.Windows.Forms.Form
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    Private components As System.ComponentModel.IContainer
+    Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
+    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
+    Friend WithEvents pnl_NavigMenu As System.Windows.Forms.Panel
+    Friend WithEvents Label_adresse_incorrecte As System.Windows.Forms.Label
+    Friend WithEvents cbx_Adresse As System.Windows.Forms.ComboBox
+    Friend WithEvents pnl_BoutonOk As System.Windows.Forms.Panel
+    Friend WithEvents pct_Ok As System.Windows.Forms.PictureBox
+    Friend WithEvents pnl_NavigDwn As System.Windows.Forms.Panel
+    Friend WithEvents pnl_NavigUp As System.Windows.Forms.Panel
+    Friend WithEvents pnl_Boutons As System.Windows.Forms.Panel
+    Friend WithEvents pct_Stop As System.Windows.Forms.PictureBox
+    Friend WithEvents pct_Home As System.Windows.Forms.PictureBox
+    Friend WithEvents pct_Refresh As System.Windows.Forms.PictureBox
+    Friend WithEvents pct_Back As System.Windows.Forms.PictureBox
+    Friend WithEvents pct_Fwd As System.Windows.Forms.PictureBox
+    Friend WithEvents pnl_Liens As System.Windows.Forms.Panel
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents stb_EnBas As System.Windows.Forms.StatusBar
+    Friend WithEvents pnl_View As System.Windows.Forms.Panel
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
 
     Friend WithEvents ButtonIMPORT As System.Windows.Forms.Button
     Friend WithEvents StatusBarPanel1 As System.Windows.Forms.StatusBarPanel

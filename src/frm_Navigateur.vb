@@ -15,6 +15,8 @@ Partial Public Class frm_Navigateur
 
     ' Déclaration de la form "infos du livres" + "liste livres" pour la navigation
     Public CODE_HTML_PAGE As String
+    ''' <summary>The address the window opens on, set by the site menus and ChoixSite.</summary>
+    Public ADRESSE_A_LANCER As String
     ''' <summary>
     ''' Must be assigned before ImportDecitre runs, which fills its fields and opens it as a dialog.
     ''' </summary>

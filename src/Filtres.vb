@@ -1,0 +1,7 @@
+''' <summary>
+''' The multi-criteria search.
+''' </summary>
+Public Class Filtres
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,7 @@
+''' <summary>
+''' The list of publishers.
+''' </summary>
+Public Class FrmCategorie
+    Inherits System.Windows.Forms.Form
+
+End Class

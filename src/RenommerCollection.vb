@@ -1,0 +1,7 @@
+''' <summary>
+''' Renaming a library.
+''' </summary>
+Public Class RenommerCollection
+    Inherits System.Windows.Forms.Form
+
+End Class

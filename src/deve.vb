@@ -1,0 +1,7 @@
+''' <summary>
+''' The unlock request.
+''' </summary>
+Public Class deve
+    Inherits System.Windows.Forms.Form
+
+End Class
