@@ -1,0 +1,33 @@
+Imports System.IO
+
+Public Class DemarrageTests
+
+    <Fact>
+    Public Sub LeDemarrageCopieLaBaseEtOuvreLaBibliothequeDemo()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Assert.True(File.Exists(Path.Combine(DossierDonnees, "Data", "DataBooksDB.mdb")))
+                     Assert.Equal("livres demo", accueil.NOM_WELVIVIA_COURANTE)
+                     Assert.Equal("livres demo", accueil.TextBoxWelviviaCourante.Text)
+                     Dim sequence = accueil.MonnaieDBDataSet.Sequence.Select("COL_TYPE = 'livres demo'")
+                     Assert.Single(sequence)
+                     Assert.Equal(0, sequence(0)("Seq"))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UneFicheEnregistreeParLaFenetreSeRelit()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     accueil.NouvelEnregistrement()
+                     accueil.TextBoxParticularite.Focus()
+                     accueil.TextBoxParticularite.Text = "Le Rouge et le Noir"
+                     accueil.SaveEnregistrement()
+                     Dim lues = Fiches(accueil, "LIVRES DEMO")
+                     Assert.Single(lues.Rows)
+                     Assert.Equal("Le Rouge et le Noir", lues.Rows(0)("Particularite"))
+                     Assert.Equal(1, lues.Rows(0)("Seq"))
+                     Assert.Equal("livres demo", lues.Rows(0)("COL_TYPE"))
+                 End Sub)
+    End Sub
+End Class

@@ -1,0 +1,74 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the program as its start does, in the temporary home that the test command gives (HOME,
+''' XDG_DATA_HOME, Mono's registry): a fresh data folder, the default main window of My.Forms,
+''' init_accueil_load, then the window shown.
+''' </summary>
+Public Module Programme
+
+    Public ReadOnly Property DossierDonnees As String
+        Get
+            Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "MesLivres")
+        End Get
+    End Property
+
+    ''' <summary>The program's default instance of a form (My.Forms.X), as its own code reaches it.</summary>
+    Public Function FormParDefaut(Of T As Form)() As T
+        Dim monProjet As Type = GetType(Welvivia.Accueil).Assembly.GetType("Welvivia.My.MyProject")
+        Dim formes As Object = monProjet.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+        Return CType(formes.GetType().GetProperty(GetType(T).Name).GetValue(formes), T)
+    End Function
+
+    ''' <summary>A fresh start: no data folder, no setting, then the start of Accueil.Main up to the window shown.</summary>
+    Public Function Demarrer() As Welvivia.Accueil
+        If Directory.Exists(DossierDonnees) Then Directory.Delete(DossierDonnees, True)
+        Try
+            DeleteSetting("RxField")
+        Catch ex As ArgumentException
+        End Try
+        Dim accueil As Welvivia.Accueil = FormParDefaut(Of Welvivia.Accueil)()
+        accueil.init_accueil_load()
+        ' The first activation asks for a new library; the tests start behind it.
+        accueil.DEMARRAGE = False
+        accueil.Show()
+        Application.DoEvents()
+        Return accueil
+    End Function
+
+    ''' <summary>
+    ''' Runs a test body on its own STA thread, as a Windows Forms program runs: each thread has its
+    ''' own My.Forms, so each test gets fresh windows. The windows are closed afterwards.
+    ''' </summary>
+    Public Sub SurFilUI(corps As Action)
+        Dim erreur As Exception = Nothing
+        Dim fil As New Thread(Sub()
+                                  Try
+                                      corps()
+                                  Catch ex As Exception
+                                      erreur = ex
+                                  Finally
+                                      For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                          f.Dispose()
+                                      Next
+                                  End Try
+                              End Sub)
+        fil.SetApartmentState(ApartmentState.STA)
+        fil.Start()
+        fil.Join()
+        If erreur IsNot Nothing Then Throw New Exception(erreur.Message, erreur)
+    End Sub
+
+    ''' <summary>The records of a library as the program reads them back.</summary>
+    Public Function Fiches(accueil As Welvivia.Accueil, bibliotheque As String) As Welvivia.MonnaieDBDataSet.MonnaieDataTable
+        Dim table As New Welvivia.MonnaieDBDataSet.MonnaieDataTable()
+        Dim adaptateur As New Welvivia.MonnaieDBDataSetTableAdapters.MonnaieTableAdapter()
+        adaptateur.Connection.ConnectionString = accueil.CNXSTRING
+        adaptateur.FillByCOLLECTYPE(table, bibliotheque)
+        Return table
+    End Function
+End Module

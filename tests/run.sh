@@ -1,0 +1,21 @@
+#!/usr/bin/env bash
+# Builds the program and its tests, then runs the tests under Mono in a temporary home (HOME,
+# XDG_DATA_HOME and Mono's registry there), on a virtual display when there is none.
+set -euo pipefail
+cd "$(dirname "$0")/.."
+dotnet build tests/Welvivia.Tests/Welvivia.Tests.vbproj -nologo -v q
+runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+home=$(mktemp -d)
+trap 'rm -rf "$home"' EXIT
+export HOME="$home" XDG_DATA_HOME="$home/.local/share" XDG_CONFIG_HOME="$home/.config" MONO_IOMAP=all
+mkdir -p "$XDG_DATA_HOME"
+display=()
+[ -n "${DISPLAY:-}" ] || display=(xvfb-run -a -s "-screen 0 1280x1024x24")
+set +e
+"${display[@]}" mono "$runner" tests/Welvivia.Tests/bin/Debug/Welvivia.Tests.dll -noshadow -parallel none "$@" | tee "$home/sortie.txt"
+code=${PIPESTATUS[0]}
+set -e
+# The closing line in the form that CI reads.
+awk '/Total: [0-9]+/ { gsub(",", ""); for (i = 1; i <= NF; i++) { if ($i == "Total:") t = $(i+1); if ($i == "Failed:") f = $(i+1); if ($i == "Errors:") e = $(i+1); if ($i == "Skipped:") s = $(i+1) } }
+     END { if (t != "") printf "%d passed, %d failed, %d skipped\n", t - f - e - s, f + e, s }' "$home/sortie.txt"
+exit "$code"
