@@ -210,7 +210,7 @@ Partial Public Class Accueil
     End Sub
     Private Sub TextBoxWelviviaCourante_TextChanged(sender As Object, e As EventArgs) Handles TextBoxWelviviaCourante.TextChanged
     End Sub
-    Private Sub txtboxPoid_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txtboxPoid_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtboxPoid.Validating
         ' Non-empty text is copied into the link field and the link view is restored. Empty text
         ' keeps the edit box open.
         If Trim(txtboxPoid.Text) <> "" Then

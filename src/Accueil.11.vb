@@ -343,7 +343,7 @@ Partial Public Class Accueil
         End If
 
     End Sub
-    Private Sub ComboBoxCategorie_TextChanged(sender As Object, e As EventArgs)
+    Private Sub ComboBoxCategorie_TextChanged(sender As Object, e As EventArgs) Handles ComboBoxCategorie.TextChanged
 
         If (ComboBoxCategorie.Text.Contains("[")) Or (ComboBoxCategorie.Text.Contains("]")) Or (ComboBoxCategorie.Text.Contains("^")) Then
             MsgBox("Le champ ne doit pas contenir les caractères [  ] ^")
@@ -361,7 +361,7 @@ Partial Public Class Accueil
         End If
 
     End Sub
-    Private Sub ComboBoxEtat_TextChanged(sender As Object, e As EventArgs)
+    Private Sub ComboBoxEtat_TextChanged(sender As Object, e As EventArgs) Handles ComboBoxEtat.TextChanged
 
         If (ComboBoxEtat.Text.Contains("[")) Or (ComboBoxEtat.Text.Contains("]")) Or (ComboBoxEtat.Text.Contains("^")) Then
             MsgBox("Le champ ne doit pas contenir les caractères [  ] ^")

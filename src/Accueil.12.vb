@@ -351,7 +351,7 @@ Partial Public Class Accueil
         ' TextChanged again.
         If PaysComboBox.Text <> Trim(PaysComboBox.Text) Then PaysComboBox.Text = Trim(PaysComboBox.Text)
     End Sub
-    Private Sub ComboBoxCategorie_Validated(sender As Object, e As EventArgs)
+    Private Sub ComboBoxCategorie_Validated(sender As Object, e As EventArgs) Handles ComboBoxCategorie.Validated
         If ComboBoxCategorie.Text <> Trim(ComboBoxCategorie.Text) Then ComboBoxCategorie.Text = Trim(ComboBoxCategorie.Text)
 
     End Sub
@@ -360,7 +360,7 @@ Partial Public Class Accueil
 
     End Sub
 
-    Private Sub ComboBoxEtat_Validated(sender As Object, e As EventArgs)
+    Private Sub ComboBoxEtat_Validated(sender As Object, e As EventArgs) Handles ComboBoxEtat.Validated
         If ComboBoxEtat.Text <> Trim(ComboBoxEtat.Text) Then ComboBoxEtat.Text = Trim(ComboBoxEtat.Text)
 
     End Sub

@@ -376,7 +376,7 @@ Partial Public Class Accueil
         MsgBox(MonnaieDataGridView.Columns(3).DisplayIndex)
     End Sub
 
-    Private Sub DateTimePicker1_Enter(sender As Object, e As EventArgs)
+    Private Sub DateTimePicker1_Enter(sender As Object, e As EventArgs) Handles DateTimePicker1.Enter
         'Date 
         If IsDate(TxtBoxDateAcq.Text) = True Then
             ' IsDate and the implicit conversion both use the current culture.
@@ -389,11 +389,11 @@ Partial Public Class Accueil
 
     End Sub
 
-    Private Sub DateTimePicker1_ValueChanged_1(sender As Object, e As EventArgs)
+    Private Sub DateTimePicker1_ValueChanged_1(sender As Object, e As EventArgs) Handles DateTimePicker1.ValueChanged
         TxtBoxDateAcq.Text = DateTimePicker1.Text
     End Sub
 
-    Private Sub TxtBoxDateAcq_TextChanged(sender As Object, e As EventArgs)
+    Private Sub TxtBoxDateAcq_TextChanged(sender As Object, e As EventArgs) Handles TxtBoxDateAcq.TextChanged
         ' Whitespace-only text is cleared. Setting "" again when it is already "" raises no
         ' TextChanged, so this does not loop.
         If Trim(TxtBoxDateAcq.Text) = "" Then TxtBoxDateAcq.Text = ""
@@ -472,7 +472,7 @@ Partial Public Class Accueil
     End Sub
 
 
-    Private Sub CheckBoxPossession_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CheckBoxPossession_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxPossession.CheckedChanged
         If CheckBoxPossession.Checked = False Then
             QuantitéTextBox.Text = ""
         Else
@@ -483,7 +483,7 @@ Partial Public Class Accueil
         End If
     End Sub
 
-    Private Sub QuantitéTextBox_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub QuantitéTextBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles QuantitéTextBox.KeyPress
         ' Codes below 32 (Backspace and the like) and 48–57, the digits 0–9, go through; every
         ' other key is refused with a message.
         If Asc(e.KeyChar) < 32 Then
@@ -499,7 +499,7 @@ Partial Public Class Accueil
         End If
     End Sub
 
-    Private Sub QuantitéTextBox_TextChanged(sender As Object, e As EventArgs)
+    Private Sub QuantitéTextBox_TextChanged(sender As Object, e As EventArgs) Handles QuantitéTextBox.TextChanged
         If Trim(QuantitéTextBox.Text) = "" Then QuantitéTextBox.Text = ""
         Try
             If (Val(QuantitéTextBox.Text) > 0) Then

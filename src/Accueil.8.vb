@@ -362,7 +362,7 @@ Partial Public Class Accueil
 
     End Sub
 
-    Private Sub TxtBoxPage_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub TxtBoxPage_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TxtBoxPage.KeyPress
 
         ' Control characters such as Backspace (below 32) pass. Only the digits 0 to 9 (48 to 57)
         ' are accepted as text.
@@ -378,12 +378,12 @@ Partial Public Class Accueil
     End Sub
 
 
-    Private Sub TxtBoxPage_TextChanged(sender As Object, e As EventArgs)
+    Private Sub TxtBoxPage_TextChanged(sender As Object, e As EventArgs) Handles TxtBoxPage.TextChanged
         ' A lone "0" is cleared so that zero displays as empty. Values such as "05" are kept.
         If Trim$(TxtBoxPage.Text) = "0" Then TxtBoxPage.Text = ""
     End Sub
 
-    Private Sub txtboxRangee_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txtboxRangee_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtboxRangee.KeyPress
 
         If Asc(e.KeyChar) < 32 Then
             e.Handled = False
@@ -397,11 +397,11 @@ Partial Public Class Accueil
     End Sub
 
 
-    Private Sub txtboxRangee_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtboxRangee_TextChanged(sender As Object, e As EventArgs) Handles txtboxRangee.TextChanged
         If Trim$(txtboxRangee.Text) = "0" Then txtboxRangee.Text = ""
     End Sub
 
-    Private Sub txtBoxPosition_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txtBoxPosition_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtBoxPosition.KeyPress
 
         If Asc(e.KeyChar) < 32 Then
             e.Handled = False
@@ -549,7 +549,7 @@ Partial Public Class Accueil
 
 
     End Sub
-    Private Sub ValeurEstimeeTextBox_Validated(sender As Object, e As EventArgs)
+    Private Sub ValeurEstimeeTextBox_Validated(sender As Object, e As EventArgs) Handles ValeurEstimeeTextBox.Validated
 
         ' Uses the same "." separator as the price field.
         ValeurEstimeeTextBox.Text = ValeurEstimeeTextBox.Text.Replace(",", ".")

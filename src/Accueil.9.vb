@@ -32,7 +32,7 @@ Partial Public Class Accueil
 
         End Try
     End Sub
-    Private Sub AversPictureBox_Paint(sender As Object, e As PaintEventArgs)
+    Private Sub AversPictureBox_Paint(sender As Object, e As PaintEventArgs) Handles AversPictureBox.Paint
         ' Runs on every repaint, so the size mode follows each newly loaded image.
         definir_size_mode_image()
     End Sub
@@ -444,11 +444,11 @@ Partial Public Class Accueil
     ''' The weight box is raised while the mouse is over it and pushed back when the mouse leaves,
     ''' so it does not stay over neighbouring controls.
     ''' </summary>
-    Private Sub txtboxPoid_MouseHover(sender As Object, e As EventArgs)
+    Private Sub txtboxPoid_MouseHover(sender As Object, e As EventArgs) Handles txtboxPoid.MouseHover
         txtboxPoid.BringToFront()
     End Sub
 
-    Private Sub txtboxPoid_MouseLeave(sender As Object, e As EventArgs)
+    Private Sub txtboxPoid_MouseLeave(sender As Object, e As EventArgs) Handles txtboxPoid.MouseLeave
         txtboxPoid.SendToBack()
     End Sub
     ''' <summary>

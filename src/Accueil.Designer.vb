@@ -112,7 +112,7 @@ Partial Class Accueil
         Me.ToolStripMenuItem6 = New System.Windows.Forms.ToolStripSeparator()
         Me.ÀproposdeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.MonnaieBindingNavigator = New System.Windows.Forms.BindingNavigator(Me.components)
-        Me.MonnaieBindingSource = New System.Windows.Forms.BindingSource(Me.components)
+        Me.MonnaieBindingSource = New BindingSourceMono(Me.components)
         Me.MonnaieDBDataSet = New Welvivia.MonnaieDBDataSet()
         Me.BindingNavigatorCountItem = New System.Windows.Forms.ToolStripLabel()
         Me.BindingNavigatorMoveFirstItem = New System.Windows.Forms.ToolStripButton()

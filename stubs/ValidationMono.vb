@@ -1,8 +1,9 @@
 ' Stand-in for what Mono's Windows Forms leaves out of ContainerControl.Validate() and of
-' BindingSource.EndEdit(): Validate is "not yet implemented" there, and EndEdit does not pull the
-' bound controls' values into the current row as .NET's CurrencyManager does. The program always calls
-' Validate just before EndEdit, so this Validate does both: the active control's Validating and
-' Validated events, then every binding of the window written to its row.
+' BindingSource: Validate is "not yet implemented" there; EndEdit does not pull the bound controls'
+' values into the current row as .NET's CurrencyManager does; AddNew does not make the new row the
+' current one. The program always calls Validate just before EndEdit, so this Validate does both:
+' the active control's Validating and Validated events, then every binding of the window written to
+' its row. BindingSourceMono, the records' binding source, makes the new row of AddNew current.
 Imports System.ComponentModel
 Imports System.Reflection
 
@@ -19,14 +20,80 @@ Partial Class Accueil
             If annulation.Cancel Then Return False
             GetType(Control).GetMethod("OnValidated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {EventArgs.Empty})
         End If
+        SupprimerLignesRetirees()
         EcrireLiaisons(Me)
         Return True
     End Function
 
+    ' Mono's grid drops a row that the program removes from it (Rows.Remove) without deleting its
+    ' record, as .NET's does: those records are deleted before the save. The grid showed the list in
+    ' order, so the n-th row left is the n-th record not yet removed.
+    Private ReadOnly _indicesRetires As New List(Of Integer)
+
+    Private Sub MonnaieDataGridView_LignesRetirees(sender As Object, e As DataGridViewRowsRemovedEventArgs) Handles MonnaieDataGridView.RowsRemoved
+        If _drapeauAvantRemaniement.Count > 0 Then Return
+        For n As Integer = 0 To e.RowCount - 1
+            Dim rang As Integer = e.RowIndex
+            Dim index As Integer = 0
+            While index < MonnaieBindingSource.Count
+                If Not _indicesRetires.Contains(index) Then
+                    If rang = 0 Then Exit While
+                    rang -= 1
+                End If
+                index += 1
+            End While
+            If index < MonnaieBindingSource.Count Then _indicesRetires.Add(index)
+        Next
+    End Sub
+
+    Private Sub SupprimerLignesRetirees()
+        If _indicesRetires.Count = 0 Then Return
+        Dim aSupprimer As List(Of DataRowView) = _indicesRetires.Where(Function(i) i < MonnaieBindingSource.Count).Select(Function(i) CType(MonnaieBindingSource(i), DataRowView)).ToList()
+        _indicesRetires.Clear()
+        Remaniement(True)
+        Try
+            Dim restante As Object = MonnaieBindingSource.List.Cast(Of DataRowView)().FirstOrDefault(Function(v) Not aSupprimer.Contains(v))
+            MonnaieBindingSource.Position = If(restante Is Nothing, -1, MonnaieBindingSource.IndexOf(restante))
+            MonnaieBindingSource.RaiseListChangedEvents = False
+            For Each v As DataRowView In aSupprimer
+                v.Delete()
+            Next
+        Finally
+            MonnaieBindingSource.RaiseListChangedEvents = True
+            MonnaieBindingSource.ResetBindings(False)
+            Remaniement(False)
+        End Try
+    End Sub
+
+    ' The grid leaves its current row (which saves it) before a new row is added. While the list is
+    ' rebuilt under the grid (a row added, a sort, a save), Mono's grid leaves rows that .NET's keeps:
+    ' leaving a row then saves nothing, as FLAG_SUP_ADD asks.
+    Private _drapeauAvantRemaniement As New Stack(Of Boolean)
+
+    Private Sub QuitterLigneAvantAjout(sender As Object, e As AddingNewEventArgs) Handles MonnaieBindingSource.AddingNew
+        MonnaieDataGridView.CurrentCell = Nothing
+    End Sub
+
+    Private Sub Accueil_Remaniement(sender As Object, e As EventArgs) Handles MyBase.Load
+        RemoveHandler CType(MonnaieBindingSource, BindingSourceMono).Remaniement, AddressOf Remaniement
+        AddHandler CType(MonnaieBindingSource, BindingSourceMono).Remaniement, AddressOf Remaniement
+    End Sub
+
+    Private Sub Remaniement(debut As Boolean)
+        If debut Then
+            _drapeauAvantRemaniement.Push(FLAG_SUP_ADD)
+            FLAG_SUP_ADD = True
+        ElseIf _drapeauAvantRemaniement.Count > 0 Then
+            FLAG_SUP_ADD = _drapeauAvantRemaniement.Pop()
+        End If
+    End Sub
+
     Private Shared Sub EcrireLiaisons(parent As Control)
         For Each c As Control In parent.Controls
             For Each b As Binding In c.DataBindings
-                If b.DataSourceUpdateMode = DataSourceUpdateMode.Never OrElse b.BindingManagerBase Is Nothing OrElse b.BindingManagerBase.Count = 0 Then Continue For
+                Dim mode As DataSourceUpdateMode = b.DataSourceUpdateMode
+                BindingSourceMono.ModesEcriture.TryGetValue(b, mode)
+                If mode = DataSourceUpdateMode.Never OrElse b.BindingManagerBase Is Nothing OrElse b.BindingManagerBase.Count = 0 Then Continue For
                 Dim ligne As DataRowView = TryCast(b.BindingManagerBase.Current, DataRowView)
                 Dim valeur As Object = c.GetType().GetProperty(b.PropertyName).GetValue(c, Nothing)
                 ' As .NET's formatter does, an empty text is written as a null value.
@@ -42,5 +109,96 @@ Partial Class Accueil
             Next
             EcrireLiaisons(c)
         Next
+    End Sub
+End Class
+
+''' <summary>
+''' A BindingSource whose AddNew gives a new row that the grid shows and that is the current one, as
+''' .NET's does. An empty field
+''' is shown as .NET shows it: Mono can't put DBNull into a check box or a picture and throws, so each
+''' binding formats, and a value it can't show puts the property's default (unchecked, no image).
+''' </summary>
+Public Class BindingSourceMono
+    Inherits BindingSource
+
+    ''' <summary>How each binding of the records was made to write its field.</summary>
+    Friend Shared ReadOnly ModesEcriture As New Dictionary(Of Binding, DataSourceUpdateMode)
+    Private _construite As Boolean
+    Private _courante As Object
+
+    Private Function Courant() As Object
+        Return If(Position >= 0 AndAlso Position < Count, Current, Nothing)
+    End Function
+
+    Protected Overrides Sub OnPositionChanged(e As EventArgs)
+        If _construite Then _courante = Courant()
+        MyBase.OnPositionChanged(e)
+    End Sub
+
+    Public Sub New(conteneur As IContainer)
+        MyBase.New(conteneur)
+        AddHandler CurrencyManager.Bindings.CollectionChanged, AddressOf LiaisonAjoutee
+        _construite = True
+    End Sub
+
+    ''' <summary>
+    ''' A new row, made current. Mono's DataView.AddNew reports its pending row to no one, and the
+    ''' grid and the bound fields lose step with the list: the row is added to the table at once
+    ''' instead, which every listener hears of, as it hears of .NET's pending row.
+    ''' </summary>
+    Public Overrides Function AddNew() As Object
+        Dim vue As DataView = TryCast(List, DataView)
+        If vue Is Nothing Then Return MyBase.AddNew()
+        OnAddingNew(New AddingNewEventArgs())
+        Dim ligne As DataRow = vue.Table.NewRow()
+        RaiseEvent Remaniement(True)
+        Try
+            vue.Table.Rows.Add(ligne)
+            Dim nouveau As DataRowView = vue.Cast(Of DataRowView)().First(Function(v) v.Row Is ligne)
+            Position = vue.Cast(Of DataRowView)().ToList().IndexOf(nouveau)
+            Return nouveau
+        Finally
+            RaiseEvent Remaniement(False)
+        End Try
+    End Function
+
+    ''' <summary>The current row stays current when the list moves it (a sort, a save), as in .NET.</summary>
+    Protected Overrides Sub OnListChanged(e As ListChangedEventArgs)
+        If Not _construite Then
+            MyBase.OnListChanged(e)
+            Return
+        End If
+        Dim courante As Object = _courante
+        RaiseEvent Remaniement(True)
+        Try
+            MyBase.OnListChanged(e)
+            If courante IsNot Nothing AndAlso Not Equals(Courant(), courante) Then
+                Dim index As Integer = List.IndexOf(courante)
+                If index >= 0 Then Position = index
+            End If
+            _courante = Courant()
+        Finally
+            RaiseEvent Remaniement(False)
+        End Try
+    End Sub
+
+    ''' <summary>Raised when the list starts (True) and ends (False) being rebuilt under its listeners.</summary>
+    Public Event Remaniement(debut As Boolean)
+
+    Private Sub LiaisonAjoutee(sender As Object, e As CollectionChangeEventArgs)
+        Dim b As Binding = TryCast(e.Element, Binding)
+        If e.Action <> CollectionChangeAction.Add OrElse b Is Nothing Then Return
+        b.FormattingEnabled = True
+        AddHandler b.BindingComplete, AddressOf LiaisonTerminee
+        ' Mono's CurrencyManager writes the fields into whatever row a change of the list puts under
+        ' them: the fields are written by Validate alone, as the program saves.
+        ModesEcriture(b) = b.DataSourceUpdateMode
+        b.DataSourceUpdateMode = DataSourceUpdateMode.Never
+    End Sub
+
+    Private Shared Sub LiaisonTerminee(sender As Object, e As BindingCompleteEventArgs)
+        If e.BindingCompleteState <> BindingCompleteState.Exception OrElse e.BindingCompleteContext <> BindingCompleteContext.ControlUpdate Then Return
+        Dim propriete As PropertyDescriptor = TypeDescriptor.GetProperties(e.Binding.Control).Find(e.Binding.PropertyName, True)
+        propriete.SetValue(e.Binding.Control, If(propriete.PropertyType.IsValueType, Activator.CreateInstance(propriete.PropertyType), Nothing))
     End Sub
 End Class

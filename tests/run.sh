@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Builds the program and its tests, then runs the tests under Mono in a temporary home (HOME,
-# XDG_DATA_HOME and Mono's registry there), on a virtual display when there is none.
+# XDG_DATA_HOME and Mono's registry there), on a virtual display (Xvfb) when there is none.
 set -euo pipefail
 cd "$(dirname "$0")/.."
 dotnet build tests/Welvivia.Tests/Welvivia.Tests.vbproj -nologo -v q
@@ -9,10 +9,18 @@ home=$(mktemp -d)
 trap 'rm -rf "$home"' EXIT
 export HOME="$home" XDG_DATA_HOME="$home/.local/share" XDG_CONFIG_HOME="$home/.config" MONO_IOMAP=all
 mkdir -p "$XDG_DATA_HOME"
-display=()
-[ -n "${DISPLAY:-}" ] || display=(xvfb-run -a -s "-screen 0 1280x1024x24")
+if [ -z "${DISPLAY:-}" ]; then
+    ecran=$((100 + RANDOM % 800))
+    while [ -e "/tmp/.X11-unix/X$ecran" ] || [ -e "/tmp/.X$ecran-lock" ]; do ecran=$((ecran + 1)); done
+    Xvfb ":$ecran" -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+    xvfb=$!
+    trap 'kill $xvfb 2>/dev/null; rm -rf "$home"' EXIT
+    for _ in $(seq 100); do [ -e "/tmp/.X11-unix/X$ecran" ] && break; sleep 0.1; done
+    sleep 0.5
+    export DISPLAY=":$ecran"
+fi
 set +e
-"${display[@]}" mono "$runner" tests/Welvivia.Tests/bin/Debug/Welvivia.Tests.dll -noshadow -parallel none "$@" | tee "$home/sortie.txt"
+timeout 1200 mono "$runner" tests/Welvivia.Tests/bin/Debug/Welvivia.Tests.dll -noshadow -parallel none "$@" | tee "$home/sortie.txt"
 code=${PIPESTATUS[0]}
 set -e
 # The closing line in the form that CI reads.

@@ -59,9 +59,41 @@ Public Module Programme
                               End Sub)
         fil.SetApartmentState(ApartmentState.STA)
         fil.Start()
-        fil.Join()
+        If Not fil.Join(TimeSpan.FromSeconds(90)) Then
+            fil.Abort()
+            Throw New TimeoutException("The test is blocked, most likely by a window nobody answered.")
+        End If
         If erreur IsNot Nothing Then Throw New Exception(erreur.Message, erreur)
     End Sub
+
+    ''' <summary>
+    ''' Answers the next modal windows (message boxes and dialogs) with the given results, in
+    ''' order, as a person would click them: the button that gives that result is clicked. For a
+    ''' dialog of the program, avant runs first on it (to fill its fields).
+    ''' </summary>
+    Public Sub Repondre(ParamArray reponses() As DialogResult)
+        RepondreAvec(Nothing, reponses)
+    End Sub
+
+    Public Sub RepondreAvec(avant As Action(Of Form), ParamArray reponses() As DialogResult)
+        Dim file As New Queue(Of DialogResult)(reponses)
+        Dim minuterie As New System.Windows.Forms.Timer() With {.Interval = 50}
+        AddHandler minuterie.Tick, Sub()
+                                       Dim dialogue As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                       If dialogue Is Nothing OrElse file.Count = 0 Then Return
+                                       If avant IsNot Nothing AndAlso dialogue.GetType().Assembly Is GetType(Welvivia.Accueil).Assembly Then avant(dialogue)
+                                       Dim voulu As DialogResult = file.Dequeue()
+                                       Dim bouton As Button = Boutons(dialogue).FirstOrDefault(Function(b) b.DialogResult = voulu OrElse
+                                           (voulu = DialogResult.OK AndAlso b.Text.Replace("&", "") = "Open"))
+                                       If bouton IsNot Nothing Then bouton.PerformClick() Else dialogue.DialogResult = voulu
+                                       If file.Count = 0 Then minuterie.Stop()
+                                   End Sub
+        minuterie.Start()
+    End Sub
+
+    Private Function Boutons(parent As Control) As IEnumerable(Of Button)
+        Return parent.Controls.OfType(Of Button)().Concat(parent.Controls.Cast(Of Control)().SelectMany(Function(c) Boutons(c)))
+    End Function
 
     ''' <summary>The records of a library as the program reads them back.</summary>
     Public Function Fiches(accueil As Welvivia.Accueil, bibliotheque As String) As Welvivia.MonnaieDBDataSet.MonnaieDataTable

@@ -1,0 +1,143 @@
+Imports System.Drawing
+Imports System.IO
+
+''' <summary>The records of the main window: new, save, delete, duplicate, cover, lend, and the rules they rest on.</summary>
+Public Class FichesTests
+
+    Private Shared Function NouvelleFiche(accueil As Welvivia.Accueil, titre As String) As Integer
+        accueil.NouvelEnregistrement()
+        accueil.TextBoxParticularite.Focus()
+        accueil.TextBoxParticularite.Text = titre
+        accueil.SaveEnregistrement()
+        Return CInt(accueil.IDTextBox.Text)
+    End Function
+
+    <Fact>
+    Public Sub UneNouvelleFichePrendLeNumeroSuivantEtLesValeursParDefaut()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     NouvelleFiche(accueil, "Premier")
+                     accueil.NouvelEnregistrement()
+                     Assert.Equal("2", accueil.IDTextBox.Text)
+                     Assert.True(accueil.CheckBoxPossession.Checked)
+                     Assert.Equal("1", accueil.QuantitéTextBox.Text)
+                     Assert.Equal(Date.Today, CDate(accueil.TxtBoxDateAcq.Text).Date)
+                     Assert.Equal(2, accueil.SequenceTableAdapter.MaxSeq("livres demo").Value)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UnNouvelAuteurEntreUneFoisDansSaListeEtLesTotauxSuivent()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     accueil.NouvelEnregistrement()
+                     accueil.TextBoxParticularite.Text = "Germinal"
+                     accueil.PaysComboBox.Focus()
+                     accueil.PaysComboBox.Text = "Émile Zola"
+                     accueil.SaveEnregistrement()
+                     NouvelleFiche(accueil, "Nana")
+                     accueil.PaysComboBox.Text = "émile zola"
+                     accueil.SaveEnregistrement()
+                     Assert.Single(accueil.MonnaieDBDataSet.Pays.Rows)
+                     Assert.Equal("Émile Zola", Fiches(accueil, "livres demo").Select("Particularite = 'Germinal'")(0)("Pays"))
+                     Assert.Equal("2", accueil.ToolStripNbTotal.Text)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SupprimerUneFicheGardeLeDernierNumeroDansSequence()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     NouvelleFiche(accueil, "A")
+                     NouvelleFiche(accueil, "B")
+                     NouvelleFiche(accueil, "C")
+                     accueil.MonnaieDataGridView.CurrentCell = accueil.MonnaieDataGridView.Rows(1).Cells("Titre")
+                     Repondre(DialogResult.Yes)
+                     accueil.BindingNavigatorDeleteItem.PerformClick()
+                     Dim restes = Fiches(accueil, "livres demo")
+                     Assert.Equal({"A", "C"}, restes.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Particularite"))).OrderBy(Function(t) t).ToArray())
+                     Assert.Equal(3, accueil.SequenceTableAdapter.MaxSeq("livres demo").Value)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DupliquerPlusieursFichesLesCopieAvecLeurCouverture()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     NouvelleFiche(accueil, "A")
+                     accueil.AversPictureBox.Image = New Bitmap(20, 30)
+                     accueil.SAVE_IMAGE = True
+                     accueil.SaveEnregistrement()
+                     NouvelleFiche(accueil, "B")
+                     accueil.MonnaieDataGridView.SelectAll()
+                     Repondre(DialogResult.Yes, DialogResult.OK)
+                     accueil.DupliquerTSMenu.PerformClick()
+                     Dim toutes = Fiches(accueil, "livres demo")
+                     Assert.Equal(4, toutes.Rows.Count)
+                     Dim copieA = toutes.Select("Particularite = 'A' AND Seq > 2")
+                     Assert.Single(copieA)
+                     Assert.IsType(Of Byte())(copieA(0)("Avers"))
+                     Assert.Equal(4, accueil.SequenceTableAdapter.MaxSeq("livres demo").Value)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LaCouvertureChargeeDepuisUnFichierRevientApresRechargement()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     NouvelleFiche(accueil, "Illustré")
+                     Dim fichier As String = Path.Combine(Path.GetTempPath(), "couverture-test.png")
+                     Using image As New Bitmap(40, 60)
+                         image.Save(fichier, Imaging.ImageFormat.Png)
+                     End Using
+                     accueil.OpenFileDialog1.FileName = fichier
+                     Repondre(DialogResult.OK)
+                     accueil.BtAvers.PerformClick()
+                     accueil.SaveEnregistrement()
+                     accueil.AfficherTout()
+                     Assert.NotNull(accueil.AversPictureBox.Image)
+                     Assert.IsType(Of Byte())(Fiches(accueil, "livres demo").Rows(0)("Avers"))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PreterPuisRendreUnLivre()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     NouvelleFiche(accueil, "Prêté")
+                     RepondreAvec(Sub(f)
+                                      Dim dialogue = CType(f, Welvivia.Preter)
+                                      dialogue.ComboEmprunteur.Text = "Paul"
+                                  End Sub, DialogResult.OK)
+                     accueil.Button4.PerformClick()
+                     Dim fiche = Fiches(accueil, "livres demo").Rows(0)
+                     Assert.Equal("Paul", fiche("Devises"))
+                     Assert.Equal(1, fiche("Prété"))
+                     Assert.Equal(Date.Today, CDate(fiche("PrétéLe")).Date)
+                     Assert.Equal("Retour prêt", accueil.Button4.Text)
+                     Repondre(DialogResult.Yes)
+                     accueil.Button4.PerformClick()
+                     fiche = Fiches(accueil, "livres demo").Rows(0)
+                     Assert.Equal(0, fiche("Prété"))
+                     Assert.Equal(DBNull.Value, fiche("PrétéLe"))
+                     Assert.Equal("Prêter", accueil.Button4.Text)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AuDelaDe40FichesLaVersionEvaluationRefuseEtProposeLaCommande()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     For i As Integer = 1 To 41
+                         accueil.MonnaieTableAdapter.Insert(i, "livres demo", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "T" & i, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                     Next
+                     accueil.AfficherTout()
+                     Dim commandeOuverte As Boolean
+                     RepondreAvec(Sub(f) commandeOuverte = TypeOf f Is Welvivia.Commander, DialogResult.Yes, DialogResult.Cancel)
+                     accueil.NouvelEnregistrement()
+                     Assert.True(commandeOuverte)
+                     Assert.Equal(41, accueil.MonnaieTableAdapter.CountDeMonnaie().Value)
+                     Assert.Equal(1, accueil.STATUTLICENCE)
+                 End Sub)
+    End Sub
+End Class
