@@ -125,6 +125,20 @@ Public Class FichesTests
     End Sub
 
     <Fact>
+    Public Sub ReappliquerLeDernierTriTrieLaGrilleCommeLaFoisPrecedente()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     NouvelleFiche(accueil, "Balzac")
+                     NouvelleFiche(accueil, "Zola")
+                     NouvelleFiche(accueil, "Flaubert")
+                     accueil.STRINGSORT = "Particularite DESC"
+                     accueil.ToolStripButton4.PerformClick()
+                     Assert.Equal("Particularite DESC", accueil.MonnaieBindingSource.Sort)
+                     Assert.Equal({"Zola", "Flaubert", "Balzac"}, accueil.MonnaieDataGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("Titre").Value)).ToArray())
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AuDelaDe40FichesLaVersionEvaluationRefuseEtProposeLaCommande()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
@@ -138,6 +152,33 @@ Public Class FichesTests
                      Assert.True(commandeOuverte)
                      Assert.Equal(41, accueil.MonnaieTableAdapter.CountDeMonnaie().Value)
                      Assert.Equal(1, accueil.STATUTLICENCE)
+                 End Sub)
+    End Sub
+End Class
+
+''' <summary>The repair that the save starts when the integrity check finds empty or duplicate records.</summary>
+Public Class ReparationTests
+
+    <Fact>
+    Public Sub LaReparationOteLesDoublonsEnGardantLePlusAncienEtLesFichesSansNumero()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Dim ajouter = Sub(seq As Integer?, titre As String, bibliotheque As String)
+                                       accueil.MonnaieTableAdapter.Insert(seq, bibliotheque, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, titre, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                                   End Sub
+                     ajouter(1, "premier", "livres demo")
+                     ajouter(1, "copie", "livres demo")
+                     ajouter(1, "autre bibliothèque", "romans")
+                     ajouter(2, "deuxième", "livres demo")
+                     ajouter(Nothing, "sans numéro", "livres demo")
+                     Assert.True(accueil.Presence_Doublons())
+                     Assert.True(accueil.Presence_Lignes_Vides())
+                     accueil.Suppression_Lignes_vides()
+                     accueil.Suppression_Doublons()
+                     Assert.Equal({"deuxième", "premier"}, Fiches(accueil, "livres demo").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Particularite"))).OrderBy(Function(t) t).ToArray())
+                     Assert.Single(Fiches(accueil, "romans").Rows)
+                     Assert.False(accueil.Presence_Doublons())
+                     Assert.False(accueil.Presence_Lignes_Vides())
                  End Sub)
     End Sub
 End Class
