@@ -92,7 +92,7 @@ Partial Public Class Accueil
         SaveEnregistrement()
     End Sub
 
-    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         ' Pending edits are saved before the reference dialog opens; the same order holds for the
         ' other list buttons.
         SaveEnregistrement()
@@ -446,27 +446,27 @@ Partial Public Class Accueil
 
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs)
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         SaveEnregistrement()
         Devises.ShowDialog()
     End Sub
 
-    Private Sub Button9_Click(sender As Object, e As EventArgs)
+    Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
         SaveEnregistrement()
         FrmCategorie.ShowDialog()
     End Sub
 
-    Private Sub Button10_Click(sender As Object, e As EventArgs)
+    Private Sub Button10_Click(sender As Object, e As EventArgs) Handles Button10.Click
         SaveEnregistrement()
         FrmEtat.ShowDialog()
     End Sub
 
-    Private Sub Button11_Click(sender As Object, e As EventArgs)
+    Private Sub Button11_Click(sender As Object, e As EventArgs) Handles Button11.Click
         SaveEnregistrement()
         Couleur.ShowDialog()
     End Sub
 
-    Private Sub Button12_Click(sender As Object, e As EventArgs)
+    Private Sub Button12_Click(sender As Object, e As EventArgs) Handles Button12.Click
         SaveEnregistrement()
         Matière.ShowDialog()
     End Sub

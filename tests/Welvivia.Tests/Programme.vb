@@ -77,16 +77,20 @@ Public Module Programme
 
     Public Sub RepondreAvec(avant As Action(Of Form), ParamArray reponses() As DialogResult)
         Dim file As New Queue(Of DialogResult)(reponses)
+        Dim dejaVu As New HashSet(Of Form)
         Dim minuterie As New System.Windows.Forms.Timer() With {.Interval = 50}
         AddHandler minuterie.Tick, Sub()
                                        Dim dialogue As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
-                                       If dialogue Is Nothing OrElse file.Count = 0 Then Return
-                                       If avant IsNot Nothing AndAlso dialogue.GetType().Assembly Is GetType(Welvivia.Accueil).Assembly Then avant(dialogue)
+                                       If dialogue Is Nothing OrElse file.Count = 0 OrElse Not dejaVu.Add(dialogue) Then Return
                                        Dim voulu As DialogResult = file.Dequeue()
-                                       Dim bouton As Button = Boutons(dialogue).FirstOrDefault(Function(b) b.DialogResult = voulu OrElse
-                                           (voulu = DialogResult.OK AndAlso b.Text.Replace("&", "") = "Open"))
-                                       If bouton IsNot Nothing Then bouton.PerformClick() Else dialogue.DialogResult = voulu
                                        If file.Count = 0 Then minuterie.Stop()
+                                       ' Run outside the tick, so that a message box that avant opens is answered by a later tick.
+                                       dialogue.BeginInvoke(New Action(Sub()
+                                                                           If avant IsNot Nothing AndAlso dialogue.GetType().Assembly Is GetType(Welvivia.Accueil).Assembly Then avant(dialogue)
+                                                                           Dim bouton As Button = Boutons(dialogue).FirstOrDefault(Function(b) b.DialogResult = voulu OrElse
+                                                                               (voulu = DialogResult.OK AndAlso b.Text.Replace("&", "") = "Open"))
+                                                                           If bouton IsNot Nothing Then bouton.PerformClick() Else dialogue.DialogResult = voulu
+                                                                       End Sub))
                                    End Sub
         minuterie.Start()
     End Sub
