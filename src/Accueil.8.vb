@@ -518,7 +518,7 @@ Partial Public Class Accueil
     End Sub
 
     Private Sub RéappliquerDerniereRechercheToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RéappliquerDerniereRechercheToolStripMenuItem.Click
-        reappliquerDerniereRecherche()
+        ToolStripButton9_Click(sender, e)
     End Sub
 
     Private Sub Button1_Click_5(sender As Object, e As EventArgs)

@@ -1,9 +1,10 @@
 ' Stand-in for what Mono's Windows Forms leaves out of ContainerControl.Validate() and of
 ' BindingSource: Validate is "not yet implemented" there; EndEdit does not pull the bound controls'
 ' values into the current row as .NET's CurrencyManager does; AddNew does not make the new row the
-' current one. The program always calls Validate just before EndEdit, so this Validate does both:
-' the active control's Validating and Validated events, then every binding of the window written to
-' its row. BindingSourceMono, the records' binding source, makes the new row of AddNew current.
+' current one; the grid loses step with the list. The program always calls Validate just before
+' EndEdit, so this Validate does both: the active control's Validating and Validated events, then
+' every field of the window written to its row. BindingSourceMono, the records' binding source,
+' keeps the current row, the fields and the grid in step.
 Imports System.ComponentModel
 Imports System.Reflection
 
@@ -21,7 +22,8 @@ Partial Class Accueil
             GetType(Control).GetMethod("OnValidated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {EventArgs.Empty})
         End If
         SupprimerLignesRetirees()
-        EcrireLiaisons(Me)
+        Dim source As BindingSourceMono = CType(MonnaieBindingSource, BindingSourceMono)
+        If source.Position >= 0 AndAlso source.Position < source.Count Then source.EcrireChamps(TryCast(source.Current, DataRowView))
         Return True
     End Function
 
@@ -88,28 +90,6 @@ Partial Class Accueil
         End If
     End Sub
 
-    Private Shared Sub EcrireLiaisons(parent As Control)
-        For Each c As Control In parent.Controls
-            For Each b As Binding In c.DataBindings
-                Dim mode As DataSourceUpdateMode = b.DataSourceUpdateMode
-                BindingSourceMono.ModesEcriture.TryGetValue(b, mode)
-                If mode = DataSourceUpdateMode.Never OrElse b.BindingManagerBase Is Nothing OrElse b.BindingManagerBase.Count = 0 Then Continue For
-                Dim ligne As DataRowView = TryCast(b.BindingManagerBase.Current, DataRowView)
-                Dim valeur As Object = c.GetType().GetProperty(b.PropertyName).GetValue(c, Nothing)
-                ' As .NET's formatter does, an empty text is written as a null value.
-                If b.FormattingEnabled AndAlso ligne IsNot Nothing AndAlso (valeur Is Nothing OrElse Equals(valeur, "")) Then
-                    ligne(b.BindingMemberInfo.BindingField) = DBNull.Value
-                Else
-                    Try
-                        b.WriteValue()
-                    Catch ex As Exception When TypeOf ex Is ArgumentException OrElse TypeOf ex Is FormatException
-                        ' A text the column can't take is not written, as in .NET.
-                    End Try
-                End If
-            Next
-            EcrireLiaisons(c)
-        Next
-    End Sub
 End Class
 
 ''' <summary>
@@ -125,6 +105,7 @@ Public Class BindingSourceMono
     Friend Shared ReadOnly ModesEcriture As New Dictionary(Of Binding, DataSourceUpdateMode)
     Private _construite As Boolean
     Private _courante As Object
+    Private _enEcriture As Boolean
 
     Private Function Courant() As Object
         Return If(Position >= 0 AndAlso Position < Count, Current, Nothing)
@@ -162,19 +143,32 @@ Public Class BindingSourceMono
         End Try
     End Function
 
-    ''' <summary>The current row stays current when the list moves it (a sort, a save), as in .NET.</summary>
+    ''' <summary>As .NET's CurrencyManager: a row the list moves stays current; a list read again shows the row now at the current place.</summary>
     Protected Overrides Sub OnListChanged(e As ListChangedEventArgs)
         If Not _construite Then
             MyBase.OnListChanged(e)
             Return
         End If
         Dim courante As Object = _courante
+        Dim champs As List(Of KeyValuePair(Of Binding, Object)) = If(_enEcriture, Nothing, LireChamps())
         RaiseEvent Remaniement(True)
         Try
             MyBase.OnListChanged(e)
+            If _enEcriture Then Return
             If courante IsNot Nothing AndAlso Not Equals(Courant(), courante) Then
-                Dim index As Integer = List.IndexOf(courante)
-                If index >= 0 Then Position = index
+                If e.ListChangedType = ListChangedType.Reset OrElse List.IndexOf(courante) < 0 Then
+                    ' As in .NET, a list read again shows the row now at the current place.
+                    For Each b As Binding In CurrencyManager.Bindings
+                        b.ReadValue()
+                    Next
+                Else
+                    ' As in .NET, the current row that the list moved stays current, and its
+                    ' fields keep what they show.
+                    Position = List.IndexOf(courante)
+                    For Each champ In champs
+                        TypeDescriptor.GetProperties(champ.Key.Control).Find(champ.Key.PropertyName, True).SetValue(champ.Key.Control, champ.Value)
+                    Next
+                End If
             End If
             _courante = Courant()
         Finally
@@ -189,11 +183,76 @@ Public Class BindingSourceMono
         Dim b As Binding = TryCast(e.Element, Binding)
         If e.Action <> CollectionChangeAction.Add OrElse b Is Nothing Then Return
         b.FormattingEnabled = True
+        AddHandler b.Format, AddressOf FormaterCase
         AddHandler b.BindingComplete, AddressOf LiaisonTerminee
         ' Mono's CurrencyManager writes the fields into whatever row a change of the list puts under
         ' them: the fields are written by Validate alone, as the program saves.
         ModesEcriture(b) = b.DataSourceUpdateMode
         b.DataSourceUpdateMode = DataSourceUpdateMode.Never
+    End Sub
+
+    ''' <summary>
+    ''' Writes every field bound to this source into the row, as .NET's CurrencyManager pulls them
+    ''' at EndCurrentEdit: an empty text is the binding's null value when that is "", an empty
+    ''' string in a text column, and not written (it doesn't parse) in another column.
+    ''' </summary>
+    Friend Sub EcrireChamps(ligne As DataRowView)
+        If ligne Is Nothing OrElse ligne.Row.RowState = DataRowState.Deleted OrElse ligne.Row.RowState = DataRowState.Detached Then Return
+        ' Every field is read before any is written: a written field can move the row in the list.
+        Dim champs As List(Of KeyValuePair(Of Binding, Object)) = LireChamps()
+        _enEcriture = True
+        Try
+            For Each champ In champs
+                Dim b As Binding = champ.Key
+                Dim mode As DataSourceUpdateMode = b.DataSourceUpdateMode
+                ModesEcriture.TryGetValue(b, mode)
+                If mode = DataSourceUpdateMode.Never Then Continue For
+                Dim valeur As Object = champ.Value
+                Dim nom As String = b.BindingMemberInfo.BindingField
+                Dim type As Type = ligne.Row.Table.Columns(nom).DataType
+                Try
+                    If valeur Is Nothing OrElse TypeOf valeur Is DBNull OrElse (Equals(valeur, "") AndAlso Equals(b.NullValue, "")) Then
+                        ligne(nom) = DBNull.Value
+                    ElseIf Equals(valeur, "") Then
+                        If type Is GetType(String) Then ligne(nom) = ""
+                    ElseIf type.IsInstanceOfType(valeur) Then
+                        ligne(nom) = valeur
+                    ElseIf TypeDescriptor.GetConverter(valeur).CanConvertTo(type) Then
+                        ligne(nom) = TypeDescriptor.GetConverter(valeur).ConvertTo(valeur, type)
+                    Else
+                        ligne(nom) = Convert.ChangeType(valeur, type)
+                    End If
+                Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is ArgumentException OrElse TypeOf ex Is NotSupportedException
+                    ' A value the column can't take is not written, as in .NET.
+                End Try
+            Next
+        Finally
+            _enEcriture = False
+        End Try
+        _courante = ligne
+        Dim index As Integer = List.IndexOf(ligne)
+        If index >= 0 AndAlso index <> Position Then
+            RaiseEvent Remaniement(True)
+            Try
+                Position = index
+            Finally
+                RaiseEvent Remaniement(False)
+            End Try
+        End If
+    End Sub
+
+    ''' <summary>What each field bound to this source shows.</summary>
+    Private Function LireChamps() As List(Of KeyValuePair(Of Binding, Object))
+        Dim champs As New List(Of KeyValuePair(Of Binding, Object))
+        For Each b As Binding In CurrencyManager.Bindings
+            If b.Control IsNot Nothing Then champs.Add(New KeyValuePair(Of Binding, Object)(b, TypeDescriptor.GetProperties(b.Control).Find(b.PropertyName, True).GetValue(b.Control)))
+        Next
+        Return champs
+    End Function
+
+    ''' <summary>A number shown in a check box's CheckState: 0 unchecked, any other checked.</summary>
+    Private Shared Sub FormaterCase(sender As Object, e As ConvertEventArgs)
+        If e.DesiredType Is GetType(CheckState) AndAlso TypeOf e.Value Is Integer Then e.Value = If(CInt(e.Value) = 0, CheckState.Unchecked, CheckState.Checked)
     End Sub
 
     Private Shared Sub LiaisonTerminee(sender As Object, e As BindingCompleteEventArgs)
