@@ -158,9 +158,11 @@ Public Class BindingSourceMono
             If courante IsNot Nothing AndAlso Not Equals(Courant(), courante) Then
                 If e.ListChangedType = ListChangedType.Reset OrElse List.IndexOf(courante) < 0 Then
                     ' As in .NET, a list read again shows the row now at the current place.
-                    For Each b As Binding In CurrencyManager.Bindings
-                        b.ReadValue()
-                    Next
+                    If Courant() IsNot Nothing Then
+                        For Each b As Binding In CurrencyManager.Bindings
+                            b.ReadValue()
+                        Next
+                    End If
                 Else
                     ' As in .NET, the current row that the list moved stays current, and its
                     ' fields keep what they show.

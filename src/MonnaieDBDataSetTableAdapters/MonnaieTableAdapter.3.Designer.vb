@@ -294,6 +294,32 @@ Namespace MonnaieDBDataSetTableAdapters
         Public Overloads Overridable Function ScalarQuery(ByVal COL_TYPE As String) As Object
             Return Scalaire(29, COL_TYPE)
         End Function
+
+        Public Overloads Overridable Function FillByCOLLECTYPETriSeq(ByVal dataTable As Global.Welvivia.MonnaieDBDataSet.MonnaieDataTable, ByVal COL_TYPE As String) As Integer
+            Return Remplir(23, dataTable, COL_TYPE)
+        End Function
+
+        Public Overloads Overridable Function FillByCOLLECTYPETriTitre(ByVal dataTable As Global.Welvivia.MonnaieDBDataSet.MonnaieDataTable, ByVal COL_TYPE As String) As Integer
+            Return Remplir(24, dataTable, COL_TYPE)
+        End Function
+
+        Public Overloads Overridable Function RenumeroterFiche(ByVal Seq As Global.System.Nullable(Of Integer), ByVal COL_TYPE As String, ByVal Original_Seq As Global.System.Nullable(Of Integer), ByVal Original_Particularite As String, ByVal Original_COL_TYPE As String) As Integer
+            Return Executer(25, Seq, COL_TYPE, Original_Seq, Original_Particularite, Original_COL_TYPE)
+        End Function
+
+        Public Overloads Overridable Function RenumeroterFicheNonMarquee(ByVal Seq As Global.System.Nullable(Of Integer), ByVal COL_TYPE As String, ByVal Original_Seq As Global.System.Nullable(Of Integer), ByVal Original_Particularite As String, ByVal Original_COL_TYPE As String) As Integer
+            Return Executer(26, Seq, COL_TYPE, Original_Seq, Original_Particularite, Original_COL_TYPE)
+        End Function
+
+        Public Overloads Overridable Function EffacerMarques(ByVal Original_COL_TYPE As String) As Integer
+            Return Executer(27, Original_COL_TYPE)
+        End Function
+
+        Public Overloads Overridable Function CountNumero(ByVal Seq As Global.System.Nullable(Of Integer), ByVal COL_TYPE As String) As Global.System.Nullable(Of Integer)
+            Dim valeur As Object = Scalaire(30, Seq, COL_TYPE)
+            If valeur Is Nothing Then Return New Global.System.Nullable(Of Integer)()
+            Return New Global.System.Nullable(Of Integer)(CType(valeur, Integer))
+        End Function
     End Class
 
 End Namespace
