@@ -532,7 +532,7 @@ Partial Public Class Accueil
     Private Sub PrintToolStripMenuItem_Click(sender As Object, e As EventArgs)
     End Sub
 
-    Private Sub SQLQueryToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub SQLQueryToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SQLQueryToolStripMenuItem.Click
         Sauvegarde.TabControl1.SelectTab(0)
         Sauvegarde.ShowDialog()
 
