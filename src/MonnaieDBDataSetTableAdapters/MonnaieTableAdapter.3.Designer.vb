@@ -176,7 +176,8 @@ Namespace MonnaieDBDataSetTableAdapters
             Return returnValue
         End Function
 
-        Private Function Executer(index As Integer, ParamArray valeurs() As Object) As Integer
+        ''' <summary>Runs command index with its parameter values, opening the connection for it as the generated methods do.</summary>
+        Private Function Lancer(Of T)(index As Integer, valeurs() As Object, execution As Func(Of Global.System.Data.OleDb.OleDbCommand, T)) As T
             Dim command As Global.System.Data.OleDb.OleDbCommand = Me.CommandCollection(index)
             For i As Integer = 0 To valeurs.Length - 1
                 command.Parameters(i).Value = If(valeurs(i), Global.System.DBNull.Value)
@@ -186,7 +187,7 @@ Namespace MonnaieDBDataSetTableAdapters
                 command.Connection.Open()
             End If
             Try
-                Return command.ExecuteNonQuery()
+                Return execution(command)
             Finally
                 If (previousConnectionState = Global.System.Data.ConnectionState.Closed) Then
                     command.Connection.Close()
@@ -194,23 +195,12 @@ Namespace MonnaieDBDataSetTableAdapters
             End Try
         End Function
 
+        Private Function Executer(index As Integer, ParamArray valeurs() As Object) As Integer
+            Return Lancer(index, valeurs, Function(c) c.ExecuteNonQuery())
+        End Function
+
         Private Function Scalaire(index As Integer, ParamArray valeurs() As Object) As Object
-            Dim command As Global.System.Data.OleDb.OleDbCommand = Me.CommandCollection(index)
-            For i As Integer = 0 To valeurs.Length - 1
-                command.Parameters(i).Value = If(valeurs(i), Global.System.DBNull.Value)
-            Next
-            Dim previousConnectionState As Global.System.Data.ConnectionState = command.Connection.State
-            If ((command.Connection.State And Global.System.Data.ConnectionState.Open) <> Global.System.Data.ConnectionState.Open) Then
-                command.Connection.Open()
-            End If
-            Dim returnValue As Object
-            Try
-                returnValue = command.ExecuteScalar()
-            Finally
-                If (previousConnectionState = Global.System.Data.ConnectionState.Closed) Then
-                    command.Connection.Close()
-                End If
-            End Try
+            Dim returnValue As Object = Lancer(index, valeurs, Function(c) c.ExecuteScalar())
             If ((returnValue Is Nothing) OrElse (returnValue.GetType Is GetType(Global.System.DBNull))) Then
                 Return Nothing
             End If
