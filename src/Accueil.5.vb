@@ -471,7 +471,7 @@ Partial Public Class Accueil
     End Sub
 
 
-    Private Sub TableauRécapitulatifToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub TableauRécapitulatifToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TableauRécapitulatifToolStripMenuItem.Click
         If ControlEvalTropdeFiches() Then Exit Sub
         ORIGINE_LANCRECAP = "Menu_ligne"
         ' The current record is saved before the recap form opens.
