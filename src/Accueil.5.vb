@@ -485,7 +485,7 @@ Partial Public Class Accueil
         End If
     End Sub
 
-    Private Sub MyPrintDocument_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub MyPrintDocument_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles MyPrintDocument.PrintPage
         Dim More As Boolean = MyDataGridViewPrinter.DrawDataGridView(e.Graphics, TAILLE_POLICE)
         ' HasMorePages defaults to False on each page, so printing stops once DrawDataGridView
         ' reports nothing left.
@@ -496,7 +496,7 @@ Partial Public Class Accueil
 
     Private Function SetupThePrinting(ByVal paysage As Boolean) As Boolean
 
-        Dim NomCat As String = GetSetting("ValvoTix", "ListItem", "TIT", NOM_WELVIVIA_COURANTE)
+        Dim NomCat As String = GetSetting("RxField", "ListItem", "TIT", NOM_WELVIVIA_COURANTE)
         Dim MyPrintDialog As PrintDialog = New PrintDialog()
 
         MyPrintDialog.AllowCurrentPage = False

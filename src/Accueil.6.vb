@@ -59,7 +59,7 @@ Partial Public Class Accueil
         Options_Impression.ShowDialog()
     End Sub
 
-    Private Sub AperçuAvantImpressionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub AperçuAvantImpressionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AperçuAvantImpressionToolStripMenuItem.Click
         TABLEUR_IMP = "Aperçu"
         Options_Impression.ShowDialog()
     End Sub

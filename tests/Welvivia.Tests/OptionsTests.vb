@@ -1,0 +1,59 @@
+Imports System.Drawing
+Imports System.Drawing.Printing
+
+''' <summary>The options window and the printing of the table.</summary>
+Public Class OptionsTests
+
+    Private Shared Sub Fiches(accueil As Welvivia.Accueil, nombre As Integer)
+        For i As Integer = 1 To nombre
+            accueil.NouvelEnregistrement()
+            accueil.TextBoxParticularite.Text = "Livre " & i
+            accueil.SaveEnregistrement()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub LesOptionsCacheUnChampEtRenommentUnLibelleAnnulerNeChangeRien()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     RepondreAvec(Sub(f)
+                                      Dim options = CType(f, Welvivia.Options)
+                                      options.ChampsAffiches(1).Checked = False
+                                      options.Reglages("LIB8").Text = "Thèmes"
+                                      options.Reglages("SDEV").Text = "$"
+                                  End Sub, DialogResult.OK)
+                     accueil.PersonnaliserToolStripMenuItem.PerformClick()
+                     Assert.False(accueil.MonnaieDataGridView.Columns(2).Visible)
+                     Assert.False(accueil.PaysComboBox.Visible)
+                     Assert.Equal("False", GetSetting("RxField", "ListItem", "HFR 2", ""))
+                     Assert.Equal("Thèmes", accueil.LIBELLE_MOTSCLES)
+                     Assert.Equal("$", accueil.SYMBOLE_DEVISE)
+                     RepondreAvec(Sub(f) CType(f, Welvivia.Options).ChampsAffiches(1).Checked = True, DialogResult.Cancel)
+                     accueil.PersonnaliserToolStripMenuItem.PerformClick()
+                     Assert.False(accueil.MonnaieDataGridView.Columns(2).Visible)
+                     Assert.Equal("False", GetSetting("RxField", "ListItem", "HFR 2", ""))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LeTableauSImprimeSurPlusieursPagesChaqueFicheUneFois()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Fiches(accueil, 35)
+                     Dim imprimante As New Welvivia.DataGridViewPrinter(accueil.MonnaieDataGridView, accueil.MyPrintDocument, True, True, "Mes livres",
+                                                                       New Font("Tahoma", 18, FontStyle.Bold), Color.Black, True)
+                     Dim lignes As New List(Of Integer)
+                     Using page As New Bitmap(827, 1169), g As Graphics = Graphics.FromImage(page)
+                         Dim suite As Boolean = True
+                         While suite AndAlso lignes.Count < 20
+                             suite = imprimante.DrawDataGridView(g, 20)
+                             lignes.Add(imprimante.LignesDeLaPage)
+                         End While
+                     End Using
+                     Assert.True(lignes.Count > 1)
+                     Assert.Equal(35, lignes.Sum())
+                     Assert.True(lignes.Take(lignes.Count - 1).All(Function(n) n = lignes(0)))
+                 End Sub)
+    End Sub
+
+End Class
