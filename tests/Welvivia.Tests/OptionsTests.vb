@@ -56,4 +56,24 @@ Public Class OptionsTests
                  End Sub)
     End Sub
 
+    <Fact>
+    Public Sub LApercuDuTableauPasseParLeTitreEtLaTailleChoisis()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Fiches(accueil, 3)
+                     RepondreAvec(Sub(f)
+                                      Dim choix = CType(f, Welvivia.Options_Impression)
+                                      choix.TextTitre.Text = "Ma bibliothèque"
+                                      choix.TaillePolice.Value = 10
+                                  End Sub, DialogResult.OK, DialogResult.Cancel)
+                     accueil.AperçuAvantImpressionToolStripMenuItem.PerformClick()
+                     Assert.Equal("Ma bibliothèque", GetSetting("RxField", "ListItem", "TIT", ""))
+                     Assert.Equal(10, accueil.TAILLE_POLICE)
+                     Assert.Equal("Ma bibliothèque", accueil.MyPrintDocument.DocumentName)
+                     Dim apercu As New PreviewPrintController()
+                     accueil.MyPrintDocument.PrintController = apercu
+                     accueil.MyPrintDocument.Print()
+                     Assert.Single(apercu.GetPreviewPageInfo())
+                 End Sub)
+    End Sub
 End Class
