@@ -76,4 +76,17 @@ Public Class OptionsTests
                      Assert.Single(apercu.GetPreviewPageInfo())
                  End Sub)
     End Sub
+    <Fact>
+    Public Sub LaFicheCouranteSApercoitSurUnePage()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Fiches(accueil, 2)
+                     RepondreAvec(Sub(f) CType(f, Welvivia.Impression).ButtonApercu.PerformClick(), DialogResult.Cancel, DialogResult.Cancel)
+                     accueil.ToolStripButton11.PerformClick()
+                     Dim apercu As New PreviewPrintController()
+                     accueil.pDoc.PrintController = apercu
+                     accueil.pDoc.Print()
+                     Assert.Single(apercu.GetPreviewPageInfo())
+                 End Sub)
+    End Sub
 End Class
