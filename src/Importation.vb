@@ -8,6 +8,8 @@ Public Class Importation
     Friend WithEvents PictureBoxLivre As PictureBox
     Friend WithEvents TxtTitre, TxtAuteur, TextEditeur, TextCollection, TextParution, txtNbPages, TextISBN, txtgenre, TextPrix, TextURL, txtdescription As TextBox
     Friend WithEvents CheckTitre, CheckAuteur, CheckEditeur, CheckCollection, CheckDateParution, CheckNbPages, CheckISBN, CheckGenre, CheckPrix, CheckLien, CheckResume, CheckImage As CheckBox
+    Friend WithEvents ButtonImporter As Button
+    Friend WithEvents ButtonAnnuler As Button
 
     Public Sub New()
         Text = "Importation de la fiche"
@@ -34,6 +36,38 @@ Public Class Importation
         CheckImage = New CheckBox() With {.Text = "Image", .Checked = True, .Bounds = New Rectangle(460, 218, 148, 22)}
         Controls.Add(PictureBoxLivre)
         Controls.Add(CheckImage)
+        ButtonImporter = New Button() With {.Text = "Importer", .Bounds = New Rectangle(432, 430, 85, 28), .DialogResult = DialogResult.OK}
+        ButtonAnnuler = New Button() With {.Text = "Annuler", .Bounds = New Rectangle(523, 430, 85, 28), .DialogResult = DialogResult.Cancel}
+        Controls.Add(ButtonImporter)
+        Controls.Add(ButtonAnnuler)
+        CancelButton = ButtonAnnuler
+    End Sub
+
+    ''' <summary>A new record of the current library from the checked fields, saved.</summary>
+    Private Sub ButtonImporter_Click(sender As Object, e As EventArgs) Handles ButtonImporter.Click
+        Dim accueil As Accueil = My.Forms.Accueil
+        accueil.NouvelEnregistrement()
+        If Not accueil.ENCREATION Then Exit Sub
+        Dim champs As New List(Of Tuple(Of CheckBox, TextBox, Control)) From {
+            Tuple.Create(CheckTitre, TxtTitre, CType(accueil.TextBoxParticularite, Control)),
+            Tuple.Create(CheckAuteur, TxtAuteur, CType(accueil.PaysComboBox, Control)),
+            Tuple.Create(CheckEditeur, TextEditeur, CType(accueil.ComboBoxCategorie, Control)),
+            Tuple.Create(CheckCollection, TextCollection, CType(accueil.ComboBoxEtat, Control)),
+            Tuple.Create(CheckDateParution, TextParution, CType(accueil.txtBoxPosition, Control)),
+            Tuple.Create(CheckNbPages, txtNbPages, CType(accueil.TxtboxDiametre, Control)),
+            Tuple.Create(CheckISBN, TextISBN, CType(accueil.TextBoxClasseur, Control)),
+            Tuple.Create(CheckGenre, txtgenre, CType(accueil.MatièreComboBox, Control)),
+            Tuple.Create(CheckPrix, TextPrix, CType(accueil.ValeurEstimeeTextBox, Control)),
+            Tuple.Create(CheckResume, txtdescription, CType(accueil.NotesTextBox, Control)),
+            Tuple.Create(CheckLien, TextURL, CType(accueil.txtboxPoid, Control))}
+        For Each champ In champs
+            If champ.Item1.Checked Then champ.Item3.Text = Trim(champ.Item2.Text)
+        Next
+        If CheckImage.Checked AndAlso PictureBoxLivre.Image IsNot Nothing Then
+            accueil.AversPictureBox.Image = New Bitmap(PictureBoxLivre.Image)
+            accueil.SAVE_IMAGE = True
+        End If
+        accueil.SaveEnregistrement()
     End Sub
 
     ''' <summary>Empties every field and checks every box before a page is read.</summary>

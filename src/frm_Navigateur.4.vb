@@ -28,7 +28,7 @@ Partial Public Class frm_Navigateur
 					str = str.Remove(i - 1, 1)
 					' Mid past the end returns "", and Asc("") throws. This guard keeps the inner
 					' loop from reading beyond the shortened string.
-					If str.Length <= i Then
+					If str.Length < i Then
 						Exit Do
 					End If
 				Loop

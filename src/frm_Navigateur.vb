@@ -628,7 +628,8 @@ Partial Public Class frm_Navigateur
                     ' later matches find nothing. An entity produced by decoding "&amp;", as
                     ' "&amp;lt;" giving "&lt;", is not in that list and is only decoded when a
                     ' later match has the same text.
-                    e_txt = Replace(e_txt, m.Value, ChrW(CInt(chrs(m.Value))))
+                    ' An entity missing from the table is left as it is.
+                    If chrs.ContainsKey(m.Value) Then e_txt = Replace(e_txt, m.Value, ChrW(CInt(chrs(m.Value))))
                 Catch ex As Exception
 
 
