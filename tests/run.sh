@@ -10,12 +10,18 @@ trap 'rm -rf "$home"' EXIT
 export HOME="$home" XDG_DATA_HOME="$home/.local/share" XDG_CONFIG_HOME="$home/.config" MONO_IOMAP=all
 mkdir -p "$XDG_DATA_HOME"
 if [ -z "${DISPLAY:-}" ]; then
-    # Xvfb picks a free display and writes its number once it accepts connections.
-    Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3>"$home/ecran" >/dev/null 2>&1 &
-    xvfb=$!
+    # A display of its own from :100 on: a free one, whose server is up and answering.
+    for ecran in $(seq 100 199); do
+        [ -e "/tmp/.X11-unix/X$ecran" ] || [ -e "/tmp/.X$ecran-lock" ] && continue
+        Xvfb ":$ecran" -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+        xvfb=$!
+        for _ in $(seq 100); do [ -e "/tmp/.X11-unix/X$ecran" ] && break; sleep 0.05; done
+        sleep 0.3
+        if kill -0 "$xvfb" 2>/dev/null && [ -e "/tmp/.X11-unix/X$ecran" ]; then break; fi
+        kill "$xvfb" 2>/dev/null
+    done
     trap 'kill $xvfb 2>/dev/null; rm -rf "$home"' EXIT
-    for _ in $(seq 200); do [ -s "$home/ecran" ] && break; sleep 0.05; done
-    export DISPLAY=":$(head -n 1 "$home/ecran")"
+    export DISPLAY=":$ecran"
 fi
 set +e
 timeout 1200 mono "$runner" tests/Welvivia.Tests/bin/Debug/Welvivia.Tests.dll -noshadow -parallel none "$@" | tee "$home/sortie.txt"
