@@ -343,7 +343,7 @@ x:                  Col += 1
             ' Only these columns count toward having something to import. A sheet whose only
             ' recognised headers are, for example, price or acquisition date is reported as
             ' empty and nothing is imported.
-            If ColTitre = 0 And ColAuteur = 0 And ColEditeur = 0 And ColGenre = 0 And ColCollection = 0 And ColResume = 0 And ColMotsCles = 0 And ColParticularite = 0 And ColAppreciation = 0 And ColNbPages = 0 And ColISBN = 0 And ColVlu = 0 Then
+            If ColTitre = 0 And ColAuteur = 0 And ColEditeur = 0 And ColGenre = 0 And ColCollection = 0 And ColResume = 0 And ColMotsCles = 0 And ColParticularite = 0 And ColAppreciation = 0 And ColNbPages = 0 And ColISBN = 0 And ColLu = 0 Then
                 MsgBox("Le fichier ne contient aucune colonne à importer." + vbCrLf + vbCrLf + "-Le tableau doit comporter au moins une colonne ayant pour titre TITRE, AUTEUR, EDITEUR, GENRE, COLLECTION, ou ISBN" + vbCrLf + vbCrLf + "-L'entête (titres des colonnes) doit obligatoirement être située sur la toute première ligne du tableau.")
             Else
                 Dim j As Integer = 0

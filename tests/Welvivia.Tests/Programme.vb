@@ -95,6 +95,29 @@ Public Module Programme
         minuterie.Start()
     End Sub
 
+    ''' <summary>Answers the next file dialog as a person would (the path typed in its name box, then Open), then the windows after it.</summary>
+    Public Sub RepondreFichier(chemin As String, ParamArray ensuite() As DialogResult)
+        Dim minuterie As New System.Windows.Forms.Timer() With {.Interval = 50}
+        AddHandler minuterie.Tick, Sub()
+                                       Dim dialogue As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                       If dialogue Is Nothing Then Return
+                                       Dim ouvrir As Button = Boutons(dialogue).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Open")
+                                       Dim nom As ComboBox = Controles(dialogue).OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                       If ouvrir Is Nothing OrElse nom Is Nothing Then Return
+                                       minuterie.Stop()
+                                       dialogue.BeginInvoke(New Action(Sub()
+                                                                           nom.Text = chemin
+                                                                           Repondre(ensuite)
+                                                                           ouvrir.PerformClick()
+                                                                       End Sub))
+                                   End Sub
+        minuterie.Start()
+    End Sub
+
+    Private Function Controles(parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().Concat(parent.Controls.Cast(Of Control)().SelectMany(Function(c) Controles(c)))
+    End Function
+
     Private Function Boutons(parent As Control) As IEnumerable(Of Button)
         Return parent.Controls.OfType(Of Button)().Concat(parent.Controls.Cast(Of Control)().SelectMany(Function(c) Boutons(c)))
     End Function

@@ -1,0 +1,82 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports System.Text
+
+''' <summary>Export to a spreadsheet and import of a list from one, with the Excel stand-in.</summary>
+Public Class TableurTests
+
+    ''' <summary>A one-sheet .xlsx workbook of text cells, written as Excel writes one (inline strings).</summary>
+    Private Shared Sub EcrireClasseur(fichier As String, lignes As String()())
+        Dim feuille As New StringBuilder("<worksheet xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main""><sheetData>")
+        For l As Integer = 0 To lignes.Length - 1
+            feuille.Append("<row r=""" & (l + 1) & """>")
+            For c As Integer = 0 To lignes(l).Length - 1
+                feuille.Append("<c r=""" & ChrW(AscW("A"c) + c) & (l + 1) & """ t=""inlineStr""><is><t>" & Security.SecurityElement.Escape(lignes(l)(c)) & "</t></is></c>")
+            Next
+            feuille.Append("</row>")
+        Next
+        feuille.Append("</sheetData></worksheet>")
+        Const relations As String = "http://schemas.openxmlformats.org/officeDocument/2006/relationships"
+        Dim parties As New Dictionary(Of String, String) From {
+            {"[Content_Types].xml", "<Types xmlns=""http://schemas.openxmlformats.org/package/2006/content-types""><Default Extension=""rels"" ContentType=""application/vnd.openxmlformats-package.relationships+xml""/><Default Extension=""xml"" ContentType=""application/xml""/><Override PartName=""/xl/workbook.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml""/><Override PartName=""/xl/worksheets/sheet1.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml""/></Types>"},
+            {"_rels/.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""" & relations & "/officeDocument"" Target=""xl/workbook.xml""/></Relationships>"},
+            {"xl/workbook.xml", "<workbook xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main"" xmlns:r=""" & relations & """><sheets><sheet name=""Feuil1"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>"},
+            {"xl/_rels/workbook.xml.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""" & relations & "/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>"},
+            {"xl/worksheets/sheet1.xml", feuille.ToString()}}
+        If File.Exists(fichier) Then File.Delete(fichier)
+        Using archive As ZipArchive = ZipFile.Open(fichier, ZipArchiveMode.Create)
+            For Each partie In parties
+                Using ecrivain As New StreamWriter(archive.CreateEntry(partie.Key).Open(), New UTF8Encoding(False))
+                    ecrivain.Write("<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?>" & partie.Value)
+                End Using
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UneListeExcelDevientDesFichesEnTrouvantLesColonnesParMotOuParLibelle()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     accueil.LIBELLE_MOTSCLES = "Thèmes"
+                     Dim fichier As String = Path.Combine(DossierDonnees, "liste.xlsx")
+                     EcrireClasseur(fichier, {
+                         ({"Titre", "Auteur", "Thèmes", "Nombre de pages"}),
+                         ({"Germinal", "Zola", "mine", "592"}),
+                         ({"Dune", "Herbert", "désert", "600"})})
+                     RepondreFichier(fichier, DialogResult.OK)
+                     accueil.ImporterDepuisExcelToolStripMenuItem.PerformClick()
+                     Dim lues = Fiches(accueil, "livres demo").Rows.Cast(Of DataRow)().OrderBy(Function(r) CInt(r("Seq"))).ToList()
+                     Assert.Equal({"Germinal", "Dune"}, lues.Select(Function(r) CStr(r("Particularite"))).ToArray())
+                     Assert.Equal({"Zola", "Herbert"}, lues.Select(Function(r) CStr(r("Pays"))).ToArray())
+                     Assert.Equal({"mine", "désert"}, lues.Select(Function(r) CStr(r("NbTirage"))).ToArray())
+                     Assert.Equal({"592", "600"}, lues.Select(Function(r) CStr(r("Diametre"))).ToArray())
+                     Assert.Equal({"Herbert", "Zola"}, Welvivia.FiltreSimples.ValeursDeLaListe("Pays"))
+                     Assert.Equal(2, accueil.MonnaieBindingSource.Count)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LExportExcelEcritLesColonnesChoisiesDansLOrdreChoisi()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     For Each titre In {"Germinal", "Dune"}
+                         accueil.NouvelEnregistrement()
+                         accueil.TextBoxParticularite.Text = titre
+                         accueil.SaveEnregistrement()
+                     Next
+                     RepondreAvec(Sub(f)
+                                      Dim choix = CType(f, Welvivia.Options_Excel)
+                                      For i As Integer = 0 To choix.ListeColonnes.Items.Count - 1
+                                          choix.ListeColonnes.SetItemChecked(i, choix.ListeColonnes.Items(i).ToString() = "Titre" OrElse i = 0)
+                                      Next
+                                      choix.ListeColonnes.SelectedIndex = 1
+                                      choix.ButtonMonter.PerformClick()
+                                  End Sub, DialogResult.OK)
+                     accueil.ToolStripMenuItem11.PerformClick()
+                     Dim lignes = File.ReadAllLines(Microsoft.Office.Interop.Excel.Application.DernierFichier)
+                     Assert.Equal("""Titre"";""Num""", lignes(0))
+                     Assert.Contains("""Germinal"";""1""", lignes)
+                     Assert.Contains("""Dune"";""2""", lignes)
+                 End Sub)
+    End Sub
+End Class
