@@ -79,4 +79,48 @@ Public Class TableurTests
                      Assert.Contains("""Dune"";""2""", lignes)
                  End Sub)
     End Sub
+
+    ''' <summary>A one-table .ods file of text cells, each row ending in repeated empty cells as Calc writes them.</summary>
+    Private Shared Sub EcrireOds(fichier As String, lignes As String()())
+        Dim contenu As New StringBuilder("<office:document-content xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:table=""urn:oasis:names:tc:opendocument:xmlns:table:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0""><office:body><office:spreadsheet><table:table table:name=""Feuille1"">")
+        For Each ligne In lignes
+            contenu.Append("<table:table-row>")
+            For Each valeur In ligne
+                contenu.Append("<table:table-cell><text:p>" & Security.SecurityElement.Escape(valeur) & "</text:p></table:table-cell>")
+            Next
+            contenu.Append("<table:table-cell table:number-columns-repeated=""3""/></table:table-row>")
+        Next
+        contenu.Append("</table:table></office:spreadsheet></office:body></office:document-content>")
+        If File.Exists(fichier) Then File.Delete(fichier)
+        Using archive As ZipArchive = ZipFile.Open(fichier, ZipArchiveMode.Create)
+            Using ecrivain As New StreamWriter(archive.CreateEntry("content.xml").Open(), New UTF8Encoding(False))
+                ecrivain.Write(contenu.ToString())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpenOfficeCalcImporteUneListeEtExporteLesColonnesChoisies()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Dim fichier As String = Path.Combine(DossierDonnees, "liste.ods")
+                     EcrireOds(fichier, {({"Auteur", "Titre"}), ({"Zola", "Germinal"}), ({"Herbert", "Dune"})})
+                     RepondreFichier(fichier, DialogResult.OK)
+                     accueil.ImporterDepuisOpenOfficeCalcToolStripMenuItem.PerformClick()
+                     Dim lues = Fiches(accueil, "livres demo").Rows.Cast(Of DataRow)().OrderBy(Function(r) CInt(r("Seq"))).ToList()
+                     Assert.Equal({"Germinal", "Dune"}, lues.Select(Function(r) CStr(r("Particularite"))).ToArray())
+                     Assert.Equal({"Zola", "Herbert"}, lues.Select(Function(r) CStr(r("Pays"))).ToArray())
+                     RepondreAvec(Sub(f)
+                                      Dim choix = CType(f, Welvivia.Options_Excel)
+                                      For i As Integer = 0 To choix.ListeColonnes.Items.Count - 1
+                                          choix.ListeColonnes.SetItemChecked(i, {"Titre", "Auteur"}.Contains(choix.ListeColonnes.Items(i).ToString()))
+                                      Next
+                                  End Sub, DialogResult.OK)
+                     accueil.ToolStripMenuItem12.PerformClick()
+                     Dim lignes = File.ReadAllLines(Welvivia.OpenOffice.Desktop.DernierFichier)
+                     Assert.Equal(3, lignes.Length)
+                     Assert.Contains("""Germinal""", lignes(1) & lignes(2))
+                     Assert.Equal("O", GetSetting("RxField", "ListItem", "TEXP", ""))
+                 End Sub)
+    End Sub
 End Class
