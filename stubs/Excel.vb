@@ -59,18 +59,29 @@ Namespace Global.Microsoft.Office.Interop.Excel
         Public Function Open(fichier As String) As Workbook
             Dim classeur As Workbook = Add()
             Dim feuille As Worksheet = CType(classeur.ActiveSheet, Worksheet)
+            Dim ligne As Integer = 0
+            For Each valeurs As Object() In LireLignes(fichier)
+                ligne += 1
+                For colonne As Integer = 0 To valeurs.Length - 1
+                    feuille.Cells(ligne, colonne + 1).Value = valeurs(colonne)
+                Next
+            Next
+            Return classeur
+        End Function
+
+        ''' <summary>The rows of the first sheet of a .xls or .xlsx file (ExcelDataReader), a value or Nothing a cell.</summary>
+        Friend Shared Iterator Function LireLignes(fichier As String) As IEnumerable(Of Object())
             Using flux As FileStream = File.Open(fichier, FileMode.Open, FileAccess.Read)
                 Using lecteur As Global.ExcelDataReader.IExcelDataReader = Global.ExcelDataReader.ExcelReaderFactory.CreateReader(flux)
-                    Dim ligne As Integer = 0
                     While lecteur.Read()
-                        ligne += 1
-                        For colonne As Integer = 0 To lecteur.FieldCount - 1
-                            feuille.Cells(ligne, colonne + 1).Value = lecteur.GetValue(colonne)
+                        Dim valeurs(lecteur.FieldCount - 1) As Object
+                        For colonne As Integer = 0 To valeurs.Length - 1
+                            valeurs(colonne) = lecteur.GetValue(colonne)
                         Next
+                        Yield valeurs
                     End While
                 End Using
             End Using
-            Return classeur
         End Function
     End Class
 

@@ -1,6 +1,6 @@
 ' Stand-in for OpenOffice Calc's automation (com.sun.star.ServiceManager), a host program that can't be
 ' had here: a class with that ProgId, so the program's CreateObject makes it, and the members the program
-' calls late bound. A document holds its cells in memory; a file is read through ExcelDataReader
+' calls late bound. A document holds its cells in memory; a file is read through the Excel stand-in's reader
 ' (.xls, .xlsx) or from its content.xml (.ods); a new document is shown as a CSV file in the temp folder, written when its window is made
 ' visible and when its columns are laid out, and the path is said on the console.
 Imports System.IO
@@ -42,18 +42,13 @@ Namespace OpenOffice
                     LireOds(fichier, document.Feuille)
                     Return document
                 End If
-                Using flux As FileStream = File.Open(fichier, FileMode.Open, FileAccess.Read)
-                    Using lecteur As Global.ExcelDataReader.IExcelDataReader = Global.ExcelDataReader.ExcelReaderFactory.CreateReader(flux)
-                        Dim ligne As Integer = 0
-                        While lecteur.Read()
-                            For colonne As Integer = 0 To lecteur.FieldCount - 1
-                                Dim v As Object = lecteur.GetValue(colonne)
-                                If v IsNot Nothing Then document.Feuille.getCellByPosition(colonne, ligne).SetString(Convert.ToString(v))
-                            Next
-                            ligne += 1
-                        End While
-                    End Using
-                End Using
+                Dim ligne As Integer = 0
+                For Each valeurs As Object() In Global.Microsoft.Office.Interop.Excel.Workbooks.LireLignes(fichier)
+                    For colonne As Integer = 0 To valeurs.Length - 1
+                        If valeurs(colonne) IsNot Nothing Then document.Feuille.getCellByPosition(colonne, ligne).SetString(Convert.ToString(valeurs(colonne)))
+                    Next
+                    ligne += 1
+                Next
             Else
                 document.Montrer()
             End If
