@@ -207,8 +207,9 @@ Partial Public Class Accueil
 
     Private Sub Accueil_Shown(sender As Object, e As EventArgs) Handles Me.Shown
 
-        ' Shows the name of the current collection once the form is first displayed.
+        ' Shows the name of the current collection and the totals of its records once the form is first displayed.
         TextBoxWelviviaCourante.Text = NOM_WELVIVIA_COURANTE
+        maj_total()
 
     End Sub
 

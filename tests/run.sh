@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Builds the program and its tests, then runs the tests under Mono in a temporary home (HOME,
-# XDG_DATA_HOME and Mono's registry there), on a virtual display (Xvfb) when there is none.
+# XDG_DATA_HOME and Mono's registry there), on a virtual display (Xvfb, with the openbox window
+# manager) when there is none.
 set -euo pipefail
 cd "$(dirname "$0")/.."
 dotnet build tests/Welvivia.Tests/Welvivia.Tests.vbproj -nologo -v q
@@ -20,8 +21,12 @@ if [ -z "${DISPLAY:-}" ]; then
         if kill -0 "$xvfb" 2>/dev/null && [ -e "/tmp/.X11-unix/X$ecran" ]; then break; fi
         kill "$xvfb" 2>/dev/null
     done
-    trap 'kill $xvfb 2>/dev/null; rm -rf "$home"' EXIT
     export DISPLAY=":$ecran"
+    # A window manager, as on a desktop: without one Mono activates no window.
+    openbox >/dev/null 2>&1 &
+    wm=$!
+    trap 'kill $wm $xvfb 2>/dev/null; rm -rf "$home"' EXIT
+    sleep 0.5
 fi
 set +e
 timeout 1200 mono "$runner" tests/Welvivia.Tests/bin/Debug/Welvivia.Tests.dll -noshadow -parallel none "$@" | tee "$home/sortie.txt"

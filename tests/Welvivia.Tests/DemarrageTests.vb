@@ -30,4 +30,28 @@ Public Class DemarrageTests
                      Assert.Equal("livres demo", lues.Rows(0)("COL_TYPE"))
                  End Sub)
     End Sub
+
+    <Fact>
+    Public Sub LePremierDemarrageDemandeUneBibliothequeLeSuivantRendLaGrilleEtLesTotaux()
+        SurFilUI(Sub()
+                     RepondreAvec(Sub(f) CType(f, Welvivia.NouvelleCollection).TextSaisie.Text = "Romans", DialogResult.OK)
+                     Dim accueil = Demarrer(premiereActivation:=True)
+                     Assert.Equal("Romans", accueil.NOM_WELVIVIA_COURANTE)
+                     For Each titre In {"Nana", "Dune"}
+                         accueil.NouvelEnregistrement()
+                         accueil.TextBoxParticularite.Text = titre
+                         accueil.SaveEnregistrement()
+                     Next
+                     accueil.MonnaieDataGridView.Columns(1).Width = 222
+                     RepondreAvec(Sub(f) CType(f, Welvivia.Options).ChampsAffiches(1).Checked = False, DialogResult.OK)
+                     accueil.PersonnaliserToolStripMenuItem.PerformClick()
+                 End Sub)
+        SurFilUI(Sub()
+                     Dim accueil = Relancer()
+                     Assert.Equal("Romans", accueil.NOM_WELVIVIA_COURANTE)
+                     Assert.Equal("2", accueil.ToolStripNbTotal.Text)
+                     Assert.Equal(222, accueil.MonnaieDataGridView.Columns(1).Width)
+                     Assert.False(accueil.PaysComboBox.Visible)
+                 End Sub)
+    End Sub
 End Class

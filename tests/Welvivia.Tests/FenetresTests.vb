@@ -41,6 +41,21 @@ Public Class FenetresTests
     End Sub
 
     <Fact>
+    Public Sub LaFenetreDesCouverturesLaisseeOuverteSuitLeModeDuMenu()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Fiche(accueil, "Germinal", "Zola")
+                     accueil.TableauRécapitulatifToolStripMenuItem.PerformClick()
+                     Attendre()
+                     accueil.Activate()
+                     Attendre()
+                     accueil.CouverturesMosaïqueToolStripMenuItem.PerformClick()
+                     Attendre()
+                     Assert.StartsWith("Couvertures - ", accueil.FrmRecap.Text)
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub UnFichierImageParFicheQuiAUneCouverture()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
@@ -63,7 +78,7 @@ Public Class FenetresTests
                      RepondreAvec(Sub(f) CType(f, Welvivia.deve).TextCode.Text = "12345-67890", DialogResult.OK)
                      accueil.DéverrouillageToolStripMenuItem.PerformClick()
                      Assert.Equal("12345-67890", accueil.AR)
-                     GetType(Form).GetMethod("OnActivated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(accueil, {EventArgs.Empty})
+                     Attendre()
                      Assert.Equal("", accueil.AR)
                      GetType(Form).GetMethod("OnLoad", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(accueil, {EventArgs.Empty})
                      Assert.Equal(1, accueil.STATUTLICENCE)

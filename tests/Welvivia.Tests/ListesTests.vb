@@ -28,6 +28,24 @@ Public Class ListesTests
     End Sub
 
     <Fact>
+    Public Sub UnAuteurSupprimeQuitteLaBoiteDesAuteursQuandLaListeSeFerme()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     RepondreAvec(Sub(f)
+                                      Dim liste = CType(f, Welvivia.FenetreListe)
+                                      liste.TextNouvelle.Text = "Hugo"
+                                      liste.ButtonAjouter.PerformClick()
+                                      liste.ListeValeurs.SelectedItem = "Hugo"
+                                      liste.ButtonSupprimer.PerformClick()
+                                  End Sub, DialogResult.Cancel)
+                     accueil.PaysToolStripMenuItem1.PerformClick()
+                     Attendre()
+                     Assert.Empty(accueil.MonnaieDBDataSet.Pays.Rows)
+                     Assert.False(accueil.RECHARGER_PAYS)
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub UnGenreInutiliseSeSupprimeUnGenreUtiliseReste()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()

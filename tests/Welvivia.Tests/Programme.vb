@@ -25,34 +25,57 @@ Public Module Programme
     End Function
 
     ''' <summary>A fresh start: no data folder, no setting, then the start of Accueil.Main up to the window shown.</summary>
-    Public Function Demarrer() As Welvivia.Accueil
+    Public Function Demarrer(Optional premiereActivation As Boolean = False) As Welvivia.Accueil
         If Directory.Exists(DossierDonnees) Then Directory.Delete(DossierDonnees, True)
         Try
             DeleteSetting("RxField")
         Catch ex As ArgumentException
         End Try
+        Return Relancer(premiereActivation)
+    End Function
+
+    ''' <summary>A start on the data and settings that the last one left.</summary>
+    Public Function Relancer(Optional premiereActivation As Boolean = True) As Welvivia.Accueil
         Dim accueil As Welvivia.Accueil = FormParDefaut(Of Welvivia.Accueil)()
         accueil.init_accueil_load()
-        ' The first activation asks for a new library; the tests start behind it.
-        accueil.DEMARRAGE = False
+        ' The first activation asks for a new library; most tests start behind it.
+        If Not premiereActivation Then accueil.DEMARRAGE = False
         accueil.Show()
-        Application.DoEvents()
+        Attendre()
         Return accueil
     End Function
+
+    ''' <summary>
+    ''' Lets the thread's message loop run for a moment, idle passes included, as between two
+    ''' actions of a person: the window manager activates the windows, and the program hears of it.
+    ''' </summary>
+    Public Sub Attendre(Optional millisecondes As Integer = 300)
+        ' Mono's DoEvents raises no Idle, and a second message loop on a later thread never ends: the idle pass is raised here.
+        Dim fin As Date = Date.Now.AddMilliseconds(millisecondes)
+        Do While Date.Now < fin
+            Application.DoEvents()
+            Application.RaiseIdle(EventArgs.Empty)
+            Thread.Sleep(20)
+        Loop
+    End Sub
 
     ''' <summary>
     ''' Runs a test body on its own STA thread, as a Windows Forms program runs: each thread has its
     ''' own My.Forms, so each test gets fresh windows. The windows are closed afterwards.
     ''' </summary>
+    <ThreadStatic> Private Repondues As List(Of Form)
+
     Public Sub SurFilUI(corps As Action)
         Dim erreur As Exception = Nothing
         Dim fil As New Thread(Sub()
+                                  Repondues = New List(Of Form)
                                   Try
                                       corps()
                                   Catch ex As Exception
                                       erreur = ex
                                   Finally
-                                      For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                      ' Mono gives a dialog the active window as its owner: a dialog left to the finalizer, its owner gone, ends the run.
+                                      For Each f As Form In Enumerable.Reverse(Repondues).Concat(Application.OpenForms.Cast(Of Form).ToList())
                                           f.Dispose()
                                       Next
                                   End Try
@@ -80,8 +103,10 @@ Public Module Programme
         Dim dejaVu As New HashSet(Of Form)
         Dim minuterie As New System.Windows.Forms.Timer() With {.Interval = 50}
         AddHandler minuterie.Tick, Sub()
-                                       Dim dialogue As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                       ' Mono lists the open windows in the order of their activation: the newest is the one not answered yet.
+                                       Dim dialogue As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not dejaVu.Contains(f))
                                        If dialogue Is Nothing OrElse file.Count = 0 OrElse Not dejaVu.Add(dialogue) Then Return
+                                       Repondues.Add(dialogue)
                                        Dim voulu As DialogResult = file.Dequeue()
                                        If file.Count = 0 Then minuterie.Stop()
                                        ' Run outside the tick, so that a message box that avant opens is answered by a later tick.
@@ -105,6 +130,7 @@ Public Module Programme
                                        Dim nom As ComboBox = Controles(dialogue).OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
                                        If ouvrir Is Nothing OrElse nom Is Nothing Then Return
                                        minuterie.Stop()
+                                       Repondues.Add(dialogue)
                                        dialogue.BeginInvoke(New Action(Sub()
                                                                            nom.Text = chemin
                                                                            Repondre(ensuite)
