@@ -62,7 +62,10 @@ Public MustInherit Class FenetreListe
     Private Sub ButtonAjouter_Click(sender As Object, e As EventArgs) Handles ButtonAjouter.Click
         Dim valeur As String = Trim(TextNouvelle.Text)
         If valeur = "" Then Exit Sub
-        If Ajouter(My.Forms.Accueil, valeur) Then
+        Dim textes As Dictionary(Of ComboBox, String) = TextesDesBoites()
+        Dim ajoutee As Boolean = Ajouter(My.Forms.Accueil, valeur)
+        RemettreTextes(textes)
+        If ajoutee Then
             TextNouvelle.Text = ""
             Remplir()
         Else
@@ -73,12 +76,33 @@ Public MustInherit Class FenetreListe
     Private Sub ButtonSupprimer_Click(sender As Object, e As EventArgs) Handles ButtonSupprimer.Click
         If ListeValeurs.SelectedItem Is Nothing Then Exit Sub
         Dim valeur As String = CStr(ListeValeurs.SelectedItem)
-        If Supprimer(My.Forms.Accueil, valeur) Then
+        Dim textes As Dictionary(Of ComboBox, String) = TextesDesBoites()
+        Dim supprimee As Boolean = Supprimer(My.Forms.Accueil, valeur)
+        RemettreTextes(textes)
+        If supprimee Then
             Remplir()
         Else
             MsgBox("""" & valeur & """ ne peut pas être supprimé : une fiche l'utilise encore.", MsgBoxStyle.Information, Text)
         End If
     End Sub
+
+    ''' <summary>
+    ''' What the main window's record boxes show: filling a box's table again changes its text, and
+    ''' the record on screen, as Accueil_Activated knows; a change of the list leaves them as they were.
+    ''' </summary>
+    Private Function TextesDesBoites() As Dictionary(Of ComboBox, String)
+        Return Controles(My.Forms.Accueil).OfType(Of ComboBox)().Where(Function(b) b.DataBindings.Count > 0).ToDictionary(Function(b) b, Function(b) b.Text)
+    End Function
+
+    Private Shared Sub RemettreTextes(textes As Dictionary(Of ComboBox, String))
+        For Each boite In textes
+            If boite.Key.Text <> boite.Value Then boite.Key.Text = boite.Value
+        Next
+    End Sub
+
+    Private Shared Function Controles(parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Controles(c)))
+    End Function
 
     Private Sub FenetreListe_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         DemanderRechargement(My.Forms.Accueil)

@@ -76,6 +76,10 @@ Partial Class Accueil
         MonnaieDataGridView.CurrentCell = Nothing
     End Sub
 
+    Private Sub ValidationMono_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        CType(MonnaieBindingSource, BindingSourceMono).MontrerCourante()
+    End Sub
+
     Private Sub Accueil_Remaniement(sender As Object, e As EventArgs) Handles MyBase.Load
         RemoveHandler CType(MonnaieBindingSource, BindingSourceMono).Remaniement, AddressOf Remaniement
         AddHandler CType(MonnaieBindingSource, BindingSourceMono).Remaniement, AddressOf Remaniement
@@ -103,6 +107,13 @@ Public Class BindingSourceMono
 
     ''' <summary>How each binding of the records was made to write its field.</summary>
     Friend Shared ReadOnly ModesEcriture As New Dictionary(Of Binding, DataSourceUpdateMode)
+    ''' <summary>
+    ''' The fields that the user or the program changed since their binding last showed the row's
+    ''' value, as .NET's bindings know them from their property's change event; and the bindings
+    ''' showing a value now, whose change events don't count.
+    ''' </summary>
+    Private ReadOnly _modifies As New HashSet(Of Binding)
+    Private ReadOnly _enAffichage As New HashSet(Of Binding)
     Private _construite As Boolean
     Private _courante As Object
     Private _enEcriture As Boolean
@@ -172,10 +183,32 @@ Public Class BindingSourceMono
                     Next
                 End If
             End If
+            If Count = 0 Then ViderChamps()
             _courante = Courant()
         Finally
             RaiseEvent Remaniement(False)
         End Try
+    End Sub
+
+    ''' <summary>As in .NET, an empty list leaves the fields empty.</summary>
+    Private Sub ViderChamps()
+        For Each b As Binding In CurrencyManager.Bindings
+            If b.Control Is Nothing Then Continue For
+            Dim propriete As PropertyDescriptor = TypeDescriptor.GetProperties(b.Control).Find(b.PropertyName, True)
+            Dim vide As Object
+            If propriete.PropertyType Is GetType(String) Then
+                vide = ""
+            ElseIf propriete.PropertyType Is GetType(Boolean) OrElse propriete.PropertyType Is GetType(CheckState) OrElse Not propriete.PropertyType.IsValueType Then
+                vide = If(propriete.PropertyType.IsValueType, Activator.CreateInstance(propriete.PropertyType), Nothing)
+            Else
+                Continue For
+            End If
+            _enAffichage.Add(b)
+            ' Mono's list box takes no empty value, only an empty text.
+            If TypeOf b.Control Is ComboBox Then b.Control.Text = "" Else propriete.SetValue(b.Control, vide)
+            _enAffichage.Remove(b)
+            _modifies.Remove(b)
+        Next
     End Sub
 
     ''' <summary>Raised when the list starts (True) and ends (False) being rebuilt under its listeners.</summary>
@@ -186,7 +219,16 @@ Public Class BindingSourceMono
         If e.Action <> CollectionChangeAction.Add OrElse b Is Nothing Then Return
         b.FormattingEnabled = True
         AddHandler b.Format, AddressOf FormaterCase
+        AddHandler b.Format, Sub() _enAffichage.Add(b)
         AddHandler b.BindingComplete, AddressOf LiaisonTerminee
+        Dim changement As Reflection.EventInfo = If(b.Control Is Nothing, Nothing, b.Control.GetType().GetEvent(b.PropertyName & "Changed"))
+        If changement Is Nothing Then
+            _modifies.Add(b)
+        Else
+            changement.AddEventHandler(b.Control, New EventHandler(Sub()
+                                                                      If Not _enAffichage.Contains(b) Then _modifies.Add(b)
+                                                                  End Sub))
+        End If
         ' Mono's CurrencyManager writes the fields into whatever row a change of the list puts under
         ' them: the fields are written by Validate alone, as the program saves.
         ModesEcriture(b) = b.DataSourceUpdateMode
@@ -194,8 +236,19 @@ Public Class BindingSourceMono
     End Sub
 
     ''' <summary>
-    ''' Writes every field bound to this source into the row, as .NET's CurrencyManager pulls them
-    ''' at EndCurrentEdit: an empty text is the binding's null value when that is "", an empty
+    ''' Mono's list boxes select their list's first value after the bindings have shown the row's, when
+    ''' the window is made: the row's values are shown again, as .NET's bindings show them last.
+    ''' </summary>
+    Friend Sub MontrerCourante()
+        If Courant() Is Nothing Then Return
+        For Each b As Binding In CurrencyManager.Bindings
+            If TypeOf b.Control Is ListControl Then b.ReadValue()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Writes the fields bound to this source whose value the user or the program changed since
+    ''' their binding showed the row's, as .NET's CurrencyManager pulls them at EndCurrentEdit: an empty text is the binding's null value when that is "", an empty
     ''' string in a text column, and not written (it doesn't parse) in another column.
     ''' </summary>
     Friend Sub EcrireChamps(ligne As DataRowView)
@@ -210,6 +263,7 @@ Public Class BindingSourceMono
                 ModesEcriture.TryGetValue(b, mode)
                 If mode = DataSourceUpdateMode.Never Then Continue For
                 Dim valeur As Object = champ.Value
+                If Not _modifies.Contains(b) Then Continue For
                 Dim nom As String = b.BindingMemberInfo.BindingField
                 Dim type As Type = ligne.Row.Table.Columns(nom).DataType
                 Try
@@ -247,9 +301,20 @@ Public Class BindingSourceMono
     Private Function LireChamps() As List(Of KeyValuePair(Of Binding, Object))
         Dim champs As New List(Of KeyValuePair(Of Binding, Object))
         For Each b As Binding In CurrencyManager.Bindings
-            If b.Control IsNot Nothing Then champs.Add(New KeyValuePair(Of Binding, Object)(b, TypeDescriptor.GetProperties(b.Control).Find(b.PropertyName, True).GetValue(b.Control)))
+            If b.Control IsNot Nothing Then champs.Add(New KeyValuePair(Of Binding, Object)(b, Lire(b)))
         Next
         Return champs
+    End Function
+
+    ''' <summary>
+    ''' What a field shows. A list box whose text is not its selected value's has no value, as in .NET:
+    ''' Mono's keeps its selection when its text is emptied or typed over.
+    ''' </summary>
+    Private Shared Function Lire(b As Binding) As Object
+        Dim boite As ComboBox = TryCast(b.Control, ComboBox)
+        If boite IsNot Nothing AndAlso b.PropertyName = "SelectedValue" AndAlso
+            (boite.SelectedItem Is Nothing OrElse boite.Text <> boite.GetItemText(boite.SelectedItem)) Then Return Nothing
+        Return TypeDescriptor.GetProperties(b.Control).Find(b.PropertyName, True).GetValue(b.Control)
     End Function
 
     ''' <summary>A number shown in a check box's CheckState: 0 unchecked, any other checked.</summary>
@@ -257,9 +322,19 @@ Public Class BindingSourceMono
         If e.DesiredType Is GetType(CheckState) AndAlso TypeOf e.Value Is Integer Then e.Value = If(CInt(e.Value) = 0, CheckState.Unchecked, CheckState.Checked)
     End Sub
 
-    Private Shared Sub LiaisonTerminee(sender As Object, e As BindingCompleteEventArgs)
-        If e.BindingCompleteState <> BindingCompleteState.Exception OrElse e.BindingCompleteContext <> BindingCompleteContext.ControlUpdate Then Return
+    Private Sub LiaisonTerminee(sender As Object, e As BindingCompleteEventArgs)
+        If e.BindingCompleteContext <> BindingCompleteContext.ControlUpdate OrElse e.Binding.Control Is Nothing Then Return
         Dim propriete As PropertyDescriptor = TypeDescriptor.GetProperties(e.Binding.Control).Find(e.Binding.PropertyName, True)
-        propriete.SetValue(e.Binding.Control, If(propriete.PropertyType.IsValueType, Activator.CreateInstance(propriete.PropertyType), Nothing))
+        If e.BindingCompleteState = BindingCompleteState.Exception Then
+            ' .NET shows an empty field in a CheckState as Indeterminate.
+            propriete.SetValue(e.Binding.Control, If(propriete.PropertyType Is GetType(CheckState), CheckState.Indeterminate,
+                                                     If(propriete.PropertyType.IsValueType, Activator.CreateInstance(propriete.PropertyType), Nothing)))
+        End If
+        ' An empty field shows an empty list box, as in .NET; Mono's keeps a value selected.
+        Dim vue As DataRowView = TryCast(Courant(), DataRowView)
+        If TypeOf e.Binding.Control Is ComboBox AndAlso vue IsNot Nothing AndAlso TypeOf vue(e.Binding.BindingMemberInfo.BindingField) Is DBNull Then e.Binding.Control.Text = ""
+        _enAffichage.Remove(e.Binding)
+        ' A field without a change event is always written, as in .NET.
+        If e.Binding.Control.GetType().GetEvent(e.Binding.PropertyName & "Changed") IsNot Nothing Then _modifies.Remove(e.Binding)
     End Sub
 End Class

@@ -39,6 +39,7 @@ Public Class BibliothequesTests
                      Assert.Equal("Romans", accueil.NOM_WELVIVIA_COURANTE)
                      Assert.Equal("Romans", GetSetting("RxField", "ListItem", "NCC", ""))
                      Assert.Equal(0, accueil.MonnaieBindingSource.Count)
+                     Assert.Equal("", accueil.TextBoxParticularite.Text)
                      Fiche(accueil, "Germinal")
                      Assert.Equal({"1 Germinal"}, Numeros(accueil, "Romans"))
                      RepondreAvec(Sub(f) Choisir(f, "livres demo"), DialogResult.OK)

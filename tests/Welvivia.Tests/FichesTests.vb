@@ -120,7 +120,29 @@ Public Class FichesTests
                      fiche = Fiches(accueil, "livres demo").Rows(0)
                      Assert.Equal(0, fiche("Prété"))
                      Assert.Equal(DBNull.Value, fiche("PrétéLe"))
+                     Assert.Equal("", If(fiche("Devises"), "").ToString())
+                     Assert.Equal("", accueil.DevisesComboBox.Text)
                      Assert.Equal("Prêter", accueil.Button4.Text)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UnEnregistrementApresRedemarrageNEcritQueCeQuiAChange()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     NouvelleFiche(accueil, "Jamais prêté")
+                     NouvelleFiche(accueil, "Prêté")
+                     RepondreAvec(Sub(f) CType(f, Welvivia.Preter).ComboEmprunteur.Text = "Jeanne", DialogResult.OK)
+                     accueil.Button4.PerformClick()
+                 End Sub)
+        SurFilUI(Sub()
+                     Dim accueil = Relancer(premiereActivation:=False)
+                     accueil.NaviguerVersFiche(1)
+                     accueil.TextBoxParticularite.Text = "Jamais prêté, relu"
+                     accueil.SaveEnregistrement()
+                     Dim fiche = Fiches(accueil, "livres demo").Select("Seq = 1")(0)
+                     Assert.Equal("Jamais prêté, relu", fiche("Particularite"))
+                     Assert.Equal(DBNull.Value, fiche("Devises"))
                  End Sub)
     End Sub
 

@@ -46,6 +46,27 @@ Public Class ListesTests
     End Sub
 
     <Fact>
+    Public Sub AjouterUnAuteurALaListeLaisseLaFicheAfficheeTelleQuelle()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     accueil.NouvelEnregistrement()
+                     accueil.TextBoxParticularite.Text = "Les Misérables"
+                     accueil.PaysComboBox.Text = "Victor Hugo"
+                     accueil.SaveEnregistrement()
+                     RepondreAvec(Sub(f)
+                                      Dim liste = CType(f, Welvivia.FenetreListe)
+                                      liste.TextNouvelle.Text = "Albert Camus"
+                                      liste.ButtonAjouter.PerformClick()
+                                  End Sub, DialogResult.Cancel)
+                     accueil.PaysToolStripMenuItem1.PerformClick()
+                     Attendre()
+                     Assert.Equal("Victor Hugo", accueil.PaysComboBox.Text)
+                     accueil.SaveEnregistrement()
+                     Assert.Equal("Victor Hugo", Fiches(accueil, "livres demo").Rows(0)("Pays"))
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub UnGenreInutiliseSeSupprimeUnGenreUtiliseReste()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
