@@ -375,7 +375,7 @@ Partial Public Class Accueil
         Dim PathDefautImage As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\MesLivres\Livres"
         Dim PathImage As String = GetSetting("ValvoTix", "ListItem", "CHIM", PathDefautImage)
         OpenFileDialog1.InitialDirectory = PathImage
-        OpenFileDialog1.Filter = "Images (*.BMP;*.JPG;*.JPEG;*.GIF;*.PNG;*.TIFF)|*.BMP;*.JPG;*.JPEG;*.GIF;*.PNG;*.TIFF|" & _
+        OpenFileDialog1.Filter = "Images (*.BMP;*.JPG;*.JPEG;*.GIF;*.PNG;*.TIFF)|*.BMP;*.JPG;*.JPEG;*.GIF;*.PNG;*.TIFF;*.bmp;*.jpg;*.jpeg;*.gif;*.png;*.tiff|" & _
           "All files (*.*)|*.*"
 
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then

@@ -1,0 +1,39 @@
+' Stand-in for two gaps of Mono's DataGridView in the main window's grid: its check-box cell shows a
+' number (the records' 0 and 1) always unchecked, where .NET's shows a non-zero number checked; and a
+' column header can't be dragged onto another (AllowUserToOrderColumns), so no column moves. Here a
+' number is shown as a check, and a header pressed then released over another header takes that
+' one's place, as .NET's drag does: the grid then raises ColumnDisplayIndexChanged itself. The check
+' box of a number is drawn here.
+Partial Class Accueil
+
+    Private _colonneSaisie As DataGridViewColumn
+
+    Private Sub GrilleMono_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs) Handles MonnaieDataGridView.CellPainting
+        If e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse Not TypeOf MonnaieDataGridView.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then Return
+        If Not (TypeOf e.Value Is Integer OrElse TypeOf e.Value Is Short OrElse TypeOf e.Value Is Long OrElse TypeOf e.Value Is Byte) Then Return
+        e.PaintBackground(e.CellBounds, (e.State And DataGridViewElementStates.Selected) <> 0)
+        Dim cote As Integer = 13
+        Dim zone As New Rectangle(e.CellBounds.X + (e.CellBounds.Width - cote) \ 2, e.CellBounds.Y + (e.CellBounds.Height - cote) \ 2, cote, cote)
+        ControlPaint.DrawCheckBox(e.Graphics, zone, If(CLng(e.Value) <> 0, ButtonState.Checked, ButtonState.Normal) Or ButtonState.Flat)
+        e.Handled = True
+    End Sub
+
+    Private Sub GrilleMono_MouseDown(sender As Object, e As MouseEventArgs) Handles MonnaieDataGridView.MouseDown
+        _colonneSaisie = Nothing
+        Dim cible As DataGridView.HitTestInfo = MonnaieDataGridView.HitTest(e.X, e.Y)
+        ' A press on a header's edge resizes the column, and is no drag.
+        If e.Button = MouseButtons.Left AndAlso cible.Type = DataGridViewHitTestType.ColumnHeader AndAlso MonnaieDataGridView.Cursor IsNot Cursors.SizeWE AndAlso
+            MonnaieDataGridView.AllowUserToOrderColumns Then _colonneSaisie = MonnaieDataGridView.Columns(cible.ColumnIndex)
+    End Sub
+
+    Private Sub GrilleMono_MouseUp(sender As Object, e As MouseEventArgs) Handles MonnaieDataGridView.MouseUp
+        Dim saisie As DataGridViewColumn = _colonneSaisie
+        _colonneSaisie = Nothing
+        If saisie Is Nothing OrElse e.Button <> MouseButtons.Left Then Return
+        Dim cible As DataGridView.HitTestInfo = MonnaieDataGridView.HitTest(e.X, e.Y)
+        If cible.Type <> DataGridViewHitTestType.ColumnHeader OrElse cible.ColumnIndex = saisie.Index Then Return
+        saisie.DisplayIndex = MonnaieDataGridView.Columns(cible.ColumnIndex).DisplayIndex
+        ' Mono's grid draws its headers again only when told.
+        MonnaieDataGridView.Invalidate()
+    End Sub
+End Class
