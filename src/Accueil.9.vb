@@ -173,7 +173,7 @@ Partial Public Class Accueil
                 MsgBox("La base de données a été réinitialisée avec succès, l'application va redémarrer.")
                 ' The new instance is launched before this form closes; RESTAURE_EXIT is set
                 ' before Close so the closing code can tell this exit apart from a normal one.
-                Process.Start(My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".exe")
+                Process.Start(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & My.Application.Info.AssemblyName & ".exe")
                 RESTAURE_EXIT = True
                 Me.Close()
             Catch ex As Exception

@@ -104,11 +104,6 @@ Partial Class Accueil
 
     'DECLARATIONS
 
-    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" ( _
-        ByVal hwnd As Integer, _
-        ByVal lpOperation As String, ByVal lpFile As String, _
-        ByVal lpParameters As String, ByVal lpDirectory As String, _
-        ByVal nShowCmd As Integer) As Integer
     ''' <summary>
     ''' A Declare with no Ansi, Unicode or Auto modifier marshals strings as Ansi, which matches the
     ''' "A" aliases here. A ByVal String passed through a Declare is marshaled in both directions,

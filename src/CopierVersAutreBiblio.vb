@@ -31,6 +31,7 @@ Public Class CopierVersAutreBiblio
         Accueil.SequenceTableAdapter.MettreAJourSequence(numero, cible)
         Accueil.SequenceTableAdapter.MettreAJourSequence(CInt(If(Accueil.MonnaieTableAdapter.ScalarQuery(source), 0)), source)
         Accueil.AfficherTout(False)
+        Accueil.maj_total()
         Return True
     End Function
 End Class

@@ -28,7 +28,7 @@ Public MustInherit Class FenetreBibliotheque
         LabelSaisie = New Label() With {.Text = libelleSaisie, .Bounds = New Rectangle(12, y + 4, 120, 20), .Visible = libelleSaisie IsNot Nothing}
         TextSaisie = New TextBox() With {.Bounds = New Rectangle(136, y, 192, 22), .Visible = libelleSaisie IsNot Nothing}
         If libelleSaisie IsNot Nothing Then y += 34
-        ButtonOK = New Button() With {.Text = "OK", .Bounds = New Rectangle(168, y + 4, 75, 26), .DialogResult = DialogResult.OK}
+        ButtonOK = New Button() With {.Text = "OK", .Bounds = New Rectangle(168, y + 4, 75, 26)}
         ButtonAnnuler = New Button() With {.Text = "Annuler", .Bounds = New Rectangle(253, y + 4, 75, 26), .DialogResult = DialogResult.Cancel}
         Controls.AddRange(New Control() {ListeBibliotheques, LabelSaisie, TextSaisie, ButtonOK, ButtonAnnuler})
         ClientSize = New Size(340, y + 42)
@@ -92,6 +92,7 @@ Public MustInherit Class FenetreBibliotheque
     End Sub
 
     Private Sub ButtonOK_Click(sender As Object, e As EventArgs) Handles ButtonOK.Click
-        If Not Valider() Then DialogResult = DialogResult.None
+        ' Set here, once the entry is valid: under Mono a button's DialogResult closes the window before its Click runs.
+        If Valider() Then DialogResult = DialogResult.OK
     End Sub
 End Class

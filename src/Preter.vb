@@ -22,7 +22,7 @@ Public Class Preter
         ComboEmprunteur = New ComboBox() With {.Bounds = New Rectangle(110, 12, 236, 22), .DropDownStyle = ComboBoxStyle.DropDown}
         Controls.Add(New Label() With {.Text = "Le :", .Bounds = New Rectangle(12, 50, 90, 20)})
         DateEmprunt = New DateTimePicker() With {.Bounds = New Rectangle(110, 46, 236, 22), .Format = DateTimePickerFormat.Short}
-        ButtonOK = New Button() With {.Text = "OK", .Bounds = New Rectangle(190, 90, 75, 26), .DialogResult = DialogResult.OK}
+        ButtonOK = New Button() With {.Text = "OK", .Bounds = New Rectangle(190, 90, 75, 26)}
         ButtonAnnuler = New Button() With {.Text = "Annuler", .Bounds = New Rectangle(271, 90, 75, 26), .DialogResult = DialogResult.Cancel}
         Controls.AddRange(New Control() {ComboEmprunteur, DateEmprunt, ButtonOK, ButtonAnnuler})
         AcceptButton = ButtonOK
@@ -41,7 +41,6 @@ Public Class Preter
     Private Sub ButtonOK_Click(sender As Object, e As EventArgs) Handles ButtonOK.Click
         If Trim(ComboEmprunteur.Text) = "" Then
             MsgBox("Indiquez à qui le livre est prêté.", MsgBoxStyle.Information, "Prêter le livre")
-            DialogResult = DialogResult.None
             Exit Sub
         End If
         Dim accueil As Accueil = My.Forms.Accueil
@@ -50,5 +49,7 @@ Public Class Preter
         accueil.CheckBoxPrétéCaché.CheckState = CheckState.Checked
         accueil.CheckBoxPrétéCaché.Checked = True
         accueil.SaveEnregistrement()
+        ' Set here, once the entry is valid: under Mono a button's DialogResult closes the window before its Click runs.
+        DialogResult = DialogResult.OK
     End Sub
 End Class

@@ -108,9 +108,20 @@ Public Class Sauvegarde
         Restaurer(CStr(ListeSauvegardes.SelectedItem))
         MsgBox("La base de données a été restaurée avec succès, l'application va redémarrer.")
         ' As the reset does: a new instance, then this one closes without saving.
-        Process.Start(My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".exe")
+        Process.Start(My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar & My.Application.Info.AssemblyName & ".exe")
         accueil.RESTAURE_EXIT = True
         Close()
         accueil.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Mono's tab control, changed while its window is hidden, leaves the previous page shown over the
+    ''' chosen one: once the window shows, only the chosen page is (through Control, as TabPage.Visible does nothing).
+    ''' </summary>
+    Private Sub Onglets_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
+        If Not Visible Then Return
+        For Each page As Control In TabControl1.TabPages
+            page.Visible = page Is TabControl1.SelectedTab
+        Next
     End Sub
 End Class

@@ -29,9 +29,19 @@ Public Class Secours
     Private Sub ButtonRestaurer_Click(sender As Object, e As EventArgs) Handles ButtonRestaurer.Click
         Sauvegarde.TabControl1.SelectTab(1)
         Sauvegarde.ShowDialog()
+        FinirSiRedemarrage()
     End Sub
 
     Private Sub ButtonReinitialiser_Click(sender As Object, e As EventArgs) Handles ButtonReinitialiser.Click
         My.Forms.Accueil.RéinitialiserLaBaseDeDonnéeToolStripMenuItem.PerformClick()
+        FinirSiRedemarrage()
+    End Sub
+
+    ''' <summary>
+    ''' After a restore or a reset the new instance is started and the main window, not yet shown, is
+    ''' closed: this instance ends here rather than go on with its start.
+    ''' </summary>
+    Private Sub FinirSiRedemarrage()
+        If My.Forms.Accueil.RESTAURE_EXIT Then End
     End Sub
 End Class

@@ -68,6 +68,7 @@ Public Class BibliothequesTests
                      accueil.TransfererTSMenu.PerformClick()
                      Assert.Equal({"6 B", "7 C"}, Numeros(accueil, "Romans"))
                      Assert.Equal({"1 A"}, Numeros(accueil, "livres demo"))
+                     Assert.Equal("1", accueil.ToolStripNbTotal.Text)
                      Assert.Equal(7, accueil.SequenceTableAdapter.MaxSeq("Romans").Value)
                      Assert.Equal(1, accueil.SequenceTableAdapter.MaxSeq("livres demo").Value)
                      RepondreAvec(Sub(f)

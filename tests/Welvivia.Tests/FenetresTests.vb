@@ -75,7 +75,11 @@ Public Class FenetresTests
     Public Sub UnCodeDeDeverrouillageFauxLaisseLaCopieEnEvaluation()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
-                     RepondreAvec(Sub(f) CType(f, Welvivia.deve).TextCode.Text = "12345-67890", DialogResult.OK)
+                     RepondreAvec(Sub(f)
+                                      ' "Demander le code" hands the request to the system's mail handler, and the window stays.
+                                      CType(f, Welvivia.deve).ButtonDemander.PerformClick()
+                                      CType(f, Welvivia.deve).TextCode.Text = "12345-67890"
+                                  End Sub, DialogResult.OK)
                      accueil.DéverrouillageToolStripMenuItem.PerformClick()
                      Assert.Equal("12345-67890", accueil.AR)
                      Attendre()

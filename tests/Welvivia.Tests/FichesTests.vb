@@ -127,6 +127,27 @@ Public Class FichesTests
     End Sub
 
     <Fact>
+    Public Sub UnPretSansEmprunteurEstRefuseEtLaFenetreResteOuverte()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     NouvelleFiche(accueil, "Prêté")
+                     Dim resteOuverte As Boolean
+                     Repondre(DialogResult.OK, DialogResult.OK)
+                     Dim minuterie As New System.Windows.Forms.Timer() With {.Interval = 1000}
+                     AddHandler minuterie.Tick, Sub()
+                                                    minuterie.Stop()
+                                                    Dim fenetre = Application.OpenForms.OfType(Of Welvivia.Preter)().FirstOrDefault()
+                                                    resteOuverte = fenetre IsNot Nothing AndAlso fenetre.Visible
+                                                    If fenetre IsNot Nothing Then fenetre.ButtonAnnuler.PerformClick()
+                                                End Sub
+                     minuterie.Start()
+                     accueil.Button4.PerformClick()
+                     Assert.True(resteOuverte)
+                     Assert.Equal(0, If(Fiches(accueil, "livres demo").Rows(0)("Prété"), 0))
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub UnEnregistrementApresRedemarrageNEcritQueCeQuiAChange()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()

@@ -36,6 +36,19 @@ Public Class OptionsTests
     End Sub
 
     <Fact>
+    Public Sub LOngletChoisiParLeMenuMontreSaPage()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Dim vues As New List(Of String)
+                     For Each menu In {accueil.ParametresToolStripMenuItem, accueil.ValeursParDéfautToolStripMenuItem}
+                         RepondreAvec(Sub(f) vues.Add(String.Join(",", CType(f, Welvivia.Options).TabControl1.TabPages.Cast(Of Control).Where(Function(p) p.Visible).Select(Function(p) p.Text))), DialogResult.Cancel)
+                         menu.PerformClick()
+                     Next
+                     Assert.Equal({"Paramètres", "Valeurs par défaut"}, vues)
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub LeTableauSImprimeSurPlusieursPagesChaqueFicheUneFois()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()

@@ -114,6 +114,7 @@ Public Module Programme
                                                                            If avant IsNot Nothing AndAlso dialogue.GetType().Assembly Is GetType(Welvivia.Accueil).Assembly Then avant(dialogue)
                                                                            Dim bouton As Button = Boutons(dialogue).FirstOrDefault(Function(b) b.DialogResult = voulu OrElse
                                                                                (voulu = DialogResult.OK AndAlso b.Text.Replace("&", "") = "Open"))
+                                                                           If bouton Is Nothing AndAlso voulu = DialogResult.OK Then bouton = TryCast(dialogue.AcceptButton, Button)
                                                                            If bouton IsNot Nothing Then bouton.PerformClick() Else dialogue.DialogResult = voulu
                                                                        End Sub))
                                    End Sub
