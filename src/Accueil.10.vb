@@ -541,6 +541,7 @@ Sub ImpressionUnitaire()
     Dim PrintDlg As New PrintDialog
     PrintDlg.Document = pDoc
     If PrintDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+        pDoc.PrintController = New ImpressionParImage()
         pDoc.Print()
     Else
     End If
@@ -567,6 +568,7 @@ Sub ImpressionMultiple()
             MonnaieBindingSource.MoveFirst()
             ' Each Print call is a separate job for the record currently selected in the binding
             ' source. MoveNext after the last row leaves the position unchanged.
+            pDoc.PrintController = New ImpressionParImage()
             For I = 1 To Nbre
                 pDoc.Print()
                 MonnaieBindingSource.MoveNext()
@@ -579,6 +581,7 @@ Sub ImpressionMultiple()
 End Sub
 Sub ImpressionTableau(OrientationPaysage As Boolean)
     If SetupThePrinting(OrientationPaysage) Then
+        MyPrintDocument.PrintController = New ImpressionParImage()
         MyPrintDocument.Print()
     End If
 End Sub

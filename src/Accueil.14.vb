@@ -40,10 +40,10 @@ Partial Public Class Accueil
                     di.CreateSubdirectory("sc")
                 End If
                 DossierSauvegarde = Path.GetTempPath & "sc"
-                bmp.Save(DossierSauvegarde & "\" & System.IO.Path.GetFileName(ImagePath), ImageFormat.Jpeg)
+                bmp.Save(DossierSauvegarde & Path.DirectorySeparatorChar & System.IO.Path.GetFileName(ImagePath), ImageFormat.Jpeg)
                 ' The read below now uses the resized JPEG. If resizing fails first, the original
                 ' file is stored.
-                ImagePath = DossierSauvegarde & "\" & System.IO.Path.GetFileName(ImagePath)
+                ImagePath = DossierSauvegarde & Path.DirectorySeparatorChar & System.IO.Path.GetFileName(ImagePath)
 
             Catch ex As Exception
             End Try

@@ -292,7 +292,7 @@ Partial Public Class Accueil
                                     PosImage = AversPictureBox.Image
                                     ' The file is named after the ID, so two rows with the same ID
                                     ' write to the same file.
-                                    DestR = ExportPath & "\" & IDTextBox.Text & ".jpg"
+                                    DestR = ExportPath & Path.DirectorySeparatorChar & IDTextBox.Text & ".jpg"
                                     Try
                                         PosImage.Save(DestR, Imaging.ImageFormat.Jpeg)
                                     Catch ex As Exception

@@ -1,13 +1,15 @@
 ' Stand-in for Microsoft Excel's automation types (Microsoft.Office.Interop.Excel), a host program that
 ' can't be had here: only the members the program calls. A workbook holds its cells in memory;
 ' Workbooks.Open reads a real .xls or .xlsx file through ExcelDataReader; making the application visible
-' (or handing it to the user) writes the active sheet to a CSV file in the temp folder and says where.
+' (or handing it to the user) writes the active sheet to a CSV file in the temp folder, numbered, and
+' says where; a picture stands in its cell as its file's path.
 Imports System.IO
 Imports System.Text
 
 Namespace Global.Microsoft.Office.Interop.Excel
 
     Public Class Application
+        Private Shared _numero As Integer
         Private ReadOnly _classeurs As New Workbooks()
         Private _visible As Boolean
 
@@ -36,7 +38,8 @@ Namespace Global.Microsoft.Office.Interop.Excel
         Private Sub Montrer()
             If _classeurs.Liste.Count = 0 Then Return
             Dim classeur As Workbook = _classeurs.Liste.Last()
-            DernierFichier = Path.Combine(Path.GetTempPath(), "Welvivia-Excel-" & classeur.Numero & ".csv")
+            _numero += 1
+            DernierFichier = Path.Combine(Path.GetTempPath(), "Welvivia-Excel-" & _numero & ".csv")
             File.WriteAllText(DernierFichier, CType(classeur.ActiveSheet, Worksheet).EnCsv(), Encoding.UTF8)
             Console.WriteLine("Excel (stand-in): sheet written to " & DernierFichier)
         End Sub
@@ -111,7 +114,8 @@ Namespace Global.Microsoft.Office.Interop.Excel
 
     Public Class Worksheet
         Friend ReadOnly Valeurs As New Dictionary(Of Tuple(Of Integer, Integer), Object)
-        Friend ReadOnly Images As New List(Of String)
+        ''' <summary>The pictures, by the cell they stand in.</summary>
+        Friend ReadOnly Images As New Dictionary(Of Tuple(Of Integer, Integer), String)
 
         Public ReadOnly Property Cells As Range
             Get
@@ -139,15 +143,16 @@ Namespace Global.Microsoft.Office.Interop.Excel
 
         ''' <summary>The sheet's values as CSV (; separated), row 1 to the last row used.</summary>
         Friend Function EnCsv() As String
-            If Valeurs.Count = 0 Then Return ""
-            Dim lignes As Integer = Valeurs.Keys.Max(Function(k) k.Item1)
-            Dim colonnes As Integer = Valeurs.Keys.Max(Function(k) k.Item2)
+            Dim cases As List(Of Tuple(Of Integer, Integer)) = Valeurs.Keys.Concat(Images.Keys).ToList()
+            If cases.Count = 0 Then Return ""
+            Dim lignes As Integer = cases.Max(Function(k) k.Item1)
+            Dim colonnes As Integer = cases.Max(Function(k) k.Item2)
             Dim texte As New StringBuilder()
             For l As Integer = 1 To lignes
                 Dim champs As New List(Of String)
                 For c As Integer = 1 To colonnes
                     Dim v As Object = Nothing
-                    Valeurs.TryGetValue(Tuple.Create(l, c), v)
+                    If Not Valeurs.TryGetValue(Tuple.Create(l, c), v) OrElse v Is Nothing Then v = If(Images.ContainsKey(Tuple.Create(l, c)), Images(Tuple.Create(l, c)), Nothing)
                     champs.Add("""" & Convert.ToString(v).Replace("""", """""") & """")
                 Next
                 texte.AppendLine(String.Join(";", champs))
@@ -180,6 +185,8 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 Return v
             End Get
             Set(v As Object)
+                ' A leading apostrophe makes Excel keep the value as text; it isn't shown.
+                If TypeOf v Is String AndAlso CStr(v).StartsWith("'") Then v = CStr(v).Substring(1)
                 _feuille.Valeurs(Tuple.Create(_ligne, _colonne)) = v
             End Set
         End Property
@@ -231,7 +238,8 @@ Namespace Global.Microsoft.Office.Interop.Excel
 
         Public Function AddPicture(fichier As String, lien As Global.Microsoft.Office.Interop.Office.MsoTriState, avecDocument As Global.Microsoft.Office.Interop.Office.MsoTriState,
                                    gauche As Single, haut As Single, largeur As Single, hauteur As Single) As Object
-            _feuille.Images.Add(fichier)
+            ' The cell under the picture's top left corner, from the standard cell size of Range.Left and Top.
+            _feuille.Images(Tuple.Create(CInt(Math.Floor(haut / 15)) + 1, CInt(Math.Floor(gauche / 48)) + 1)) = fichier
             Return Nothing
         End Function
     End Class

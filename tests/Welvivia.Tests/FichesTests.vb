@@ -86,7 +86,8 @@ Public Class FichesTests
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
                      NouvelleFiche(accueil, "Illustré")
-                     Dim fichier As String = Path.Combine(Path.GetTempPath(), "couverture-test.png")
+                     ' A folder of its own: Mono's file window makes a thumbnail of each image it lists.
+                     Dim fichier As String = Path.Combine(Directory.CreateDirectory(Path.Combine(DossierDonnees, "Couvertures")).FullName, "couverture-test.png")
                      Using image As New Bitmap(40, 60)
                          image.Save(fichier, Imaging.ImageFormat.Png)
                      End Using

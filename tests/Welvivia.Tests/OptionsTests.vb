@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Drawing
 Imports System.Drawing.Printing
 
@@ -89,6 +90,35 @@ Public Class OptionsTests
                      Assert.Single(apercu.GetPreviewPageInfo())
                  End Sub)
     End Sub
+    <Fact>
+    Public Sub LeTableauImprimeApresSonApercuArriveSurLImprimanteAvecSesCases()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Fiches(accueil, 3)
+                     ' The PDF printer (cups-pdf) writes the jobs into ~/PDF of the home that CUPS knows.
+                     Dim dossier As String = "/root/PDF"
+                     Dim debut As Date = Date.Now.AddSeconds(-1)
+                     Repondre(DialogResult.OK, DialogResult.Cancel)
+                     accueil.AperçuAvantImpressionToolStripMenuItem.PerformClick()
+                     Repondre(DialogResult.OK, DialogResult.OK)
+                     accueil.ImprimerToolStripMenuItem.PerformClick()
+                     Dim pdf As String = Nothing
+                     For essai As Integer = 1 To 60
+                         If Directory.Exists(dossier) Then pdf = Directory.GetFiles(dossier, "*.pdf").FirstOrDefault(Function(f) File.GetLastWriteTime(f) >= debut)
+                         If pdf IsNot Nothing Then Exit For
+                         Threading.Thread.Sleep(500)
+                     Next
+                     Assert.NotNull(pdf)
+                     ' The page as an image: the table's rows and lines are there, not only its title.
+                     Dim image As String = Path.Combine(Path.GetTempPath(), "welvivia-page")
+                     Process.Start(New ProcessStartInfo("pdftoppm", "-r 50 -png -singlefile " & pdf & " " & image) With {.UseShellExecute = False}).WaitForExit()
+                     Using page As New Bitmap(image & ".png")
+                         Dim lignesEncrees As Integer = Enumerable.Range(0, page.Height).Count(Function(y) Enumerable.Range(0, page.Width).Any(Function(x) page.GetPixel(x, y).GetBrightness() < 0.5))
+                         Assert.True(lignesEncrees > 15, lignesEncrees & " inked lines")
+                     End Using
+                 End Sub)
+    End Sub
+
     <Fact>
     Public Sub LaFicheCouranteSApercoitSurUnePage()
         SurFilUI(Sub()

@@ -81,6 +81,40 @@ Public Class TableurTests
     End Sub
 
     ''' <summary>A one-table .ods file of text cells, each row ending in repeated empty cells as Calc writes them.</summary>
+    <Fact>
+    Public Sub DesCouverturesImporteesAvecLaListeRessortentALExport()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Dim fichier As String = Path.Combine(DossierDonnees, "couvertures.xlsx")
+                     Dim lignes As New List(Of String()) From {({"Titre", "Image"})}
+                     For Each titre In {"Germinal", "Nana", "Dune"}
+                         Dim image As String = Path.Combine(DossierDonnees, titre & ".png")
+                         Using couverture As New Drawing.Bitmap(300, 450)
+                             couverture.Save(image, Drawing.Imaging.ImageFormat.Png)
+                         End Using
+                         lignes.Add({titre, image})
+                     Next
+                     EcrireClasseur(fichier, lignes.ToArray())
+                     RepondreFichier(fichier, DialogResult.OK)
+                     accueil.ImporterDepuisExcelToolStripMenuItem.PerformClick()
+                     Assert.All(Fiches(accueil, "livres demo").Rows.Cast(Of DataRow)(), Sub(r) Assert.IsType(Of Byte())(r("Avers")))
+                     RepondreAvec(Sub(f)
+                                      Dim choix = CType(f, Welvivia.Options_Excel)
+                                      For i As Integer = 0 To choix.ListeColonnes.Items.Count - 1
+                                          choix.ListeColonnes.SetItemChecked(i, choix.ListeColonnes.Items(i).ToString() = "Titre" OrElse i = 0)
+                                      Next
+                                      choix.CheckImages.Checked = True
+                                  End Sub, DialogResult.OK)
+                     accueil.ToolStripMenuItem11.PerformClick()
+                     Dim feuille = File.ReadAllLines(Microsoft.Office.Interop.Excel.Application.DernierFichier)
+                     For Each numero In {1, 2, 3}
+                         Dim couverture As String = Path.Combine(Path.GetTempPath(), "sc", numero & ".jpg")
+                         Assert.True(File.Exists(couverture))
+                         Assert.Contains(feuille, Function(l) l.Contains("""" & couverture & """"))
+                     Next
+                 End Sub)
+    End Sub
+
     Private Shared Sub EcrireOds(fichier As String, lignes As String()())
         Dim contenu As New StringBuilder("<office:document-content xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:table=""urn:oasis:names:tc:opendocument:xmlns:table:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0""><office:body><office:spreadsheet><table:table table:name=""Feuille1"">")
         For Each ligne In lignes
