@@ -3,7 +3,8 @@
 ' column header can't be dragged onto another (AllowUserToOrderColumns), so no column moves. Here a
 ' number is shown as a check, and a header pressed then released over another header takes that
 ' one's place, as .NET's drag does: the grid then raises ColumnDisplayIndexChanged itself. The check
-' box of a number is drawn here.
+' box of a number is drawn here. And a right-click on one of several selected rows leaves them
+' selected, as .NET's grid does, where Mono's, going on with the press, keeps the clicked cell alone.
 Partial Class Accueil
 
     Private _colonneSaisie As DataGridViewColumn
@@ -35,5 +36,39 @@ Partial Class Accueil
         saisie.DisplayIndex = MonnaieDataGridView.Columns(cible.ColumnIndex).DisplayIndex
         ' Mono's grid draws its headers again only when told.
         MonnaieDataGridView.Invalidate()
+    End Sub
+
+    ' The rows selected when a right-click on one of them began, kept selected while the grid handles the press.
+    Private _lignesDuClicDroit As List(Of DataGridViewRow)
+    Private _restauration As Boolean
+
+    Private Sub GrilleMono_ClicDroit(sender As Object, e As MouseEventArgs) Handles MonnaieDataGridView.MouseDown
+        _lignesDuClicDroit = Nothing
+        If e.Button <> MouseButtons.Right Then Return
+        Dim cible As DataGridView.HitTestInfo = MonnaieDataGridView.HitTest(e.X, e.Y)
+        Dim lignes As List(Of DataGridViewRow) = MonnaieDataGridView.SelectedCells.Cast(Of DataGridViewCell)().Select(Function(c) c.OwningRow).Distinct().ToList()
+        If cible.RowIndex < 0 OrElse lignes.Count < 2 OrElse Not lignes.Any(Function(l) l.Index = cible.RowIndex) Then Return
+        _lignesDuClicDroit = lignes
+        ' Once Mono's grid is done with the press.
+        MonnaieDataGridView.BeginInvoke(New MethodInvoker(Sub()
+                                                              RemettreLignes()
+                                                              _lignesDuClicDroit = Nothing
+                                                          End Sub))
+    End Sub
+
+    Private Sub GrilleMono_SelectionChanged(sender As Object, e As EventArgs) Handles MonnaieDataGridView.SelectionChanged
+        If _lignesDuClicDroit IsNot Nothing AndAlso Not _restauration Then RemettreLignes()
+    End Sub
+
+    Private Sub RemettreLignes()
+        If _lignesDuClicDroit Is Nothing Then Return
+        _restauration = True
+        Try
+            For Each ligne As DataGridViewRow In _lignesDuClicDroit
+                If ligne.Index >= 0 Then ligne.Selected = True
+            Next
+        Finally
+            _restauration = False
+        End Try
     End Sub
 End Class

@@ -1,5 +1,6 @@
 Imports System.Drawing
 Imports System.IO
+Imports System.Reflection
 
 ''' <summary>The records of the main window: new, save, delete, duplicate, cover, lend, and the rules they rest on.</summary>
 Public Class FichesTests
@@ -69,7 +70,15 @@ Public Class FichesTests
                      accueil.SAVE_IMAGE = True
                      accueil.SaveEnregistrement()
                      NouvelleFiche(accueil, "B")
-                     accueil.MonnaieDataGridView.SelectAll()
+                     ' Both rows selected, then a right-click on one of them opens the menu.
+                     Dim grille = accueil.MonnaieDataGridView
+                     grille.Rows(0).Selected = True
+                     grille.Rows(1).Selected = True
+                     Dim cellule = grille.GetCellDisplayRectangle(1, 0, False)
+                     For Each methode In {"OnMouseDown", "OnMouseUp"}
+                         GetType(DataGridView).GetMethod(methode, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grille, {New MouseEventArgs(MouseButtons.Right, 1, cellule.X + 5, cellule.Y + 5, 0)})
+                     Next
+                     Attendre()
                      Repondre(DialogResult.Yes, DialogResult.OK)
                      accueil.DupliquerTSMenu.PerformClick()
                      Dim toutes = Fiches(accueil, "livres demo")
