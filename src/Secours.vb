@@ -27,21 +27,23 @@ Public Class Secours
     End Sub
 
     Private Sub ButtonRestaurer_Click(sender As Object, e As EventArgs) Handles ButtonRestaurer.Click
+        Dim accueil As Accueil = My.Forms.Accueil
         Sauvegarde.TabControl1.SelectTab(1)
         Sauvegarde.ShowDialog()
-        FinirSiRedemarrage()
+        FinirSiRedemarrage(accueil)
     End Sub
 
     Private Sub ButtonReinitialiser_Click(sender As Object, e As EventArgs) Handles ButtonReinitialiser.Click
-        My.Forms.Accueil.RéinitialiserLaBaseDeDonnéeToolStripMenuItem.PerformClick()
-        FinirSiRedemarrage()
+        Dim accueil As Accueil = My.Forms.Accueil
+        accueil.RéinitialiserLaBaseDeDonnéeToolStripMenuItem.PerformClick()
+        FinirSiRedemarrage(accueil)
     End Sub
 
     ''' <summary>
     ''' After a restore or a reset the new instance is started and the main window, not yet shown, is
-    ''' closed: this instance ends here rather than go on with its start.
+    ''' closed (My.Forms then makes another one): this instance ends here rather than go on with its start.
     ''' </summary>
-    Private Sub FinirSiRedemarrage()
-        If My.Forms.Accueil.RESTAURE_EXIT Then End
+    Private Sub FinirSiRedemarrage(accueil As Accueil)
+        If accueil.RESTAURE_EXIT Then End
     End Sub
 End Class
