@@ -114,14 +114,7 @@ Public Class Sauvegarde
         accueil.Close()
     End Sub
 
-    ''' <summary>
-    ''' Mono's tab control, changed while its window is hidden, leaves the previous page shown over the
-    ''' chosen one: once the window shows, only the chosen page is (through Control, as TabPage.Visible does nothing).
-    ''' </summary>
     Private Sub Onglets_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
-        If Not Visible Then Return
-        For Each page As Control In TabControl1.TabPages
-            page.Visible = page Is TabControl1.SelectedTab
-        Next
+        If Visible Then OngletsMono.MontrerOngletChoisi(TabControl1)
     End Sub
 End Class

@@ -53,7 +53,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
         Friend ReadOnly Liste As New List(Of Workbook)
 
         Public Function Add(Optional modele As Object = Nothing) As Workbook
-            Dim classeur As New Workbook(Liste.Count + 1)
+            Dim classeur As New Workbook()
             Liste.Add(classeur)
             Return classeur
         End Function
@@ -89,11 +89,9 @@ Namespace Global.Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Workbook
-        Friend ReadOnly Numero As Integer
         Private ReadOnly _feuille As New Worksheet()
 
-        Friend Sub New(numero As Integer)
-            Me.Numero = numero
+        Friend Sub New()
         End Sub
 
         Public ReadOnly Property ActiveSheet As Object

@@ -113,6 +113,8 @@ Public Class BindingSourceMono
     ''' showing a value now, whose change events don't count.
     ''' </summary>
     Private ReadOnly _modifies As New HashSet(Of Binding)
+    ''' <summary>The bindings whose property has no change event: as in .NET, always written.</summary>
+    Private ReadOnly _sansEvenement As New HashSet(Of Binding)
     Private ReadOnly _enAffichage As New HashSet(Of Binding)
     Private _construite As Boolean
     Private _courante As Object
@@ -207,7 +209,7 @@ Public Class BindingSourceMono
             ' Mono's list box takes no empty value, only an empty text.
             If TypeOf b.Control Is ComboBox Then b.Control.Text = "" Else propriete.SetValue(b.Control, vide)
             _enAffichage.Remove(b)
-            _modifies.Remove(b)
+            ValeurMontree(b)
         Next
     End Sub
 
@@ -223,6 +225,7 @@ Public Class BindingSourceMono
         AddHandler b.BindingComplete, AddressOf LiaisonTerminee
         Dim changement As Reflection.EventInfo = If(b.Control Is Nothing, Nothing, b.Control.GetType().GetEvent(b.PropertyName & "Changed"))
         If changement Is Nothing Then
+            _sansEvenement.Add(b)
             _modifies.Add(b)
         Else
             changement.AddEventHandler(b.Control, New EventHandler(Sub()
@@ -334,7 +337,11 @@ Public Class BindingSourceMono
         Dim vue As DataRowView = TryCast(Courant(), DataRowView)
         If TypeOf e.Binding.Control Is ComboBox AndAlso vue IsNot Nothing AndAlso TypeOf vue(e.Binding.BindingMemberInfo.BindingField) Is DBNull Then e.Binding.Control.Text = ""
         _enAffichage.Remove(e.Binding)
-        ' A field without a change event is always written, as in .NET.
-        If e.Binding.Control.GetType().GetEvent(e.Binding.PropertyName & "Changed") IsNot Nothing Then _modifies.Remove(e.Binding)
+        ValeurMontree(e.Binding)
+    End Sub
+
+    ''' <summary>The field shows the row's value now: unchanged, unless it has no change event (always written).</summary>
+    Private Sub ValeurMontree(b As Binding)
+        If Not _sansEvenement.Contains(b) Then _modifies.Remove(b)
     End Sub
 End Class

@@ -80,7 +80,6 @@ Public Class TableurTests
                  End Sub)
     End Sub
 
-    ''' <summary>A one-table .ods file of text cells, each row ending in repeated empty cells as Calc writes them.</summary>
     <Fact>
     Public Sub DesCouverturesImporteesAvecLaListeRessortentALExport()
         SurFilUI(Sub()
@@ -115,6 +114,7 @@ Public Class TableurTests
                  End Sub)
     End Sub
 
+    ''' <summary>A one-table .ods file of text cells, each row ending in repeated empty cells as Calc writes them.</summary>
     Private Shared Sub EcrireOds(fichier As String, lignes As String()())
         Dim contenu As New StringBuilder("<office:document-content xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" xmlns:table=""urn:oasis:names:tc:opendocument:xmlns:table:1.0"" xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0""><office:body><office:spreadsheet><table:table table:name=""Feuille1"">")
         For Each ligne In lignes
