@@ -5,6 +5,9 @@
 ' one's place, as .NET's drag does: the grid then raises ColumnDisplayIndexChanged itself. The check
 ' box of a number is drawn here. And a right-click on one of several selected rows leaves them
 ' selected, as .NET's grid does, where Mono's, going on with the press, keeps the clicked cell alone.
+' A sort asked while the grid has no rows is applied to its list, as .NET's grid applies it.
+Imports System.ComponentModel
+
 Partial Class Accueil
 
     Private _colonneSaisie As DataGridViewColumn
@@ -36,6 +39,18 @@ Partial Class Accueil
         saisie.DisplayIndex = MonnaieDataGridView.Columns(cible.ColumnIndex).DisplayIndex
         ' Mono's grid draws its headers again only when told.
         MonnaieDataGridView.Invalidate()
+    End Sub
+
+    ' A sort asked of the grid while it has no rows is applied to its list, as .NET's grid does; Mono's
+    ' leaves it, and the list is sorted at a later sort, under a new record being typed.
+    Private Sub GrilleMono_TrierListeVide(sender As Object, e As AddingNewEventArgs) Handles MonnaieBindingSource.AddingNew
+        Dim colonne As DataGridViewColumn = MonnaieDataGridView.SortedColumn
+        Dim gestionnaire As CurrencyManager = CType(BindingContext(MonnaieBindingSource), CurrencyManager)
+        Dim liste As IBindingList = TryCast(gestionnaire.List, IBindingList)
+        If MonnaieDataGridView.RowCount > 0 OrElse colonne Is Nothing OrElse Not colonne.IsDataBound OrElse liste Is Nothing OrElse Not liste.SupportsSorting Then Return
+        Dim sens As ListSortDirection = If(MonnaieDataGridView.SortOrder = SortOrder.Descending, ListSortDirection.Descending, ListSortDirection.Ascending)
+        If liste.IsSorted AndAlso liste.SortProperty IsNot Nothing AndAlso liste.SortProperty.Name = colonne.DataPropertyName AndAlso liste.SortDirection = sens Then Return
+        liste.ApplySort(gestionnaire.GetItemProperties()(colonne.DataPropertyName), sens)
     End Sub
 
     ' The rows selected when a right-click on one of them began, kept selected while the grid handles the press.

@@ -109,10 +109,13 @@ Public Class BindingSourceMono
     Friend Shared ReadOnly ModesEcriture As New Dictionary(Of Binding, DataSourceUpdateMode)
     ''' <summary>
     ''' The fields that the user or the program changed since their binding last showed the row's
-    ''' value, as .NET's bindings know them from their property's change event; and the bindings
+    ''' value, as .NET's bindings know them from their property's change event; the value each
+    ''' showed then (Mono's setters leave out change events that .NET's raise: Checked raises no
+    ''' CheckStateChanged, an emptied list box's text no SelectedValueChanged); and the bindings
     ''' showing a value now, whose change events don't count.
     ''' </summary>
     Private ReadOnly _modifies As New HashSet(Of Binding)
+    Private ReadOnly _montrees As New Dictionary(Of Binding, Object)
     ''' <summary>The bindings whose property has no change event: as in .NET, always written.</summary>
     Private ReadOnly _sansEvenement As New HashSet(Of Binding)
     Private ReadOnly _enAffichage As New HashSet(Of Binding)
@@ -138,11 +141,13 @@ Public Class BindingSourceMono
     ''' <summary>
     ''' A new row, made current. Mono's DataView.AddNew reports its pending row to no one, and the
     ''' grid and the bound fields lose step with the list: the row is added to the table at once
-    ''' instead, which every listener hears of, as it hears of .NET's pending row.
+    ''' instead, which every listener hears of, as it hears of .NET's pending row. As .NET's, it
+    ''' first ends the edit of the current row with the fields' values.
     ''' </summary>
     Public Overrides Function AddNew() As Object
         Dim vue As DataView = TryCast(List, DataView)
         If vue Is Nothing Then Return MyBase.AddNew()
+        EcrireChamps(TryCast(Courant(), DataRowView))
         OnAddingNew(New AddingNewEventArgs())
         Dim ligne As DataRow = vue.Table.NewRow()
         RaiseEvent Remaniement(True)
@@ -219,6 +224,11 @@ Public Class BindingSourceMono
     Private Sub LiaisonAjoutee(sender As Object, e As CollectionChangeEventArgs)
         Dim b As Binding = TryCast(e.Element, Binding)
         If e.Action <> CollectionChangeAction.Add OrElse b Is Nothing Then Return
+        ' Mono's CurrencyManager writes the fields into whatever row a change of the list puts under
+        ' them: the fields are written by Validate alone, as the program saves. Set first: the
+        ' formatting set below shows the row, which a binding written on change would write back.
+        ModesEcriture(b) = b.DataSourceUpdateMode
+        b.DataSourceUpdateMode = DataSourceUpdateMode.Never
         b.FormattingEnabled = True
         AddHandler b.Format, AddressOf FormaterCase
         AddHandler b.Format, Sub() _enAffichage.Add(b)
@@ -232,10 +242,6 @@ Public Class BindingSourceMono
                                                                       If Not _enAffichage.Contains(b) Then _modifies.Add(b)
                                                                   End Sub))
         End If
-        ' Mono's CurrencyManager writes the fields into whatever row a change of the list puts under
-        ' them: the fields are written by Validate alone, as the program saves.
-        ModesEcriture(b) = b.DataSourceUpdateMode
-        b.DataSourceUpdateMode = DataSourceUpdateMode.Never
     End Sub
 
     ''' <summary>
@@ -266,7 +272,8 @@ Public Class BindingSourceMono
                 ModesEcriture.TryGetValue(b, mode)
                 If mode = DataSourceUpdateMode.Never Then Continue For
                 Dim valeur As Object = champ.Value
-                If Not _modifies.Contains(b) Then Continue For
+                Dim montree As Object = Nothing
+                If Not _modifies.Contains(b) AndAlso (Not _montrees.TryGetValue(b, montree) OrElse Equals(valeur, montree)) Then Continue For
                 Dim nom As String = b.BindingMemberInfo.BindingField
                 Dim type As Type = ligne.Row.Table.Columns(nom).DataType
                 Try
@@ -333,9 +340,17 @@ Public Class BindingSourceMono
             propriete.SetValue(e.Binding.Control, If(propriete.PropertyType Is GetType(CheckState), CheckState.Indeterminate,
                                                      If(propriete.PropertyType.IsValueType, Activator.CreateInstance(propriete.PropertyType), Nothing)))
         End If
-        ' An empty field shows an empty list box, as in .NET; Mono's keeps a value selected.
+        ' An empty field shows an empty list box, as in .NET; Mono's keeps a value selected. And a list
+        ' box whose text was emptied shows the value selected again, as .NET's, whose emptied text
+        ' leaves no value selected; Mono's keeps the selection, and a new selection of the same value changes nothing.
         Dim vue As DataRowView = TryCast(Courant(), DataRowView)
-        If TypeOf e.Binding.Control Is ComboBox AndAlso vue IsNot Nothing AndAlso TypeOf vue(e.Binding.BindingMemberInfo.BindingField) Is DBNull Then e.Binding.Control.Text = ""
+        Dim boite As ComboBox = TryCast(e.Binding.Control, ComboBox)
+        If boite IsNot Nothing AndAlso vue IsNot Nothing AndAlso TypeOf vue(e.Binding.BindingMemberInfo.BindingField) Is DBNull Then
+            boite.Text = ""
+        ElseIf boite IsNot Nothing AndAlso vue IsNot Nothing AndAlso boite.SelectedItem IsNot Nothing AndAlso Equals(boite.SelectedValue, vue(e.Binding.BindingMemberInfo.BindingField)) AndAlso
+            boite.Text <> boite.GetItemText(boite.SelectedItem) Then
+            boite.Text = boite.GetItemText(boite.SelectedItem)
+        End If
         _enAffichage.Remove(e.Binding)
         ValeurMontree(e.Binding)
     End Sub
@@ -343,5 +358,6 @@ Public Class BindingSourceMono
     ''' <summary>The field shows the row's value now: unchanged, unless it has no change event (always written).</summary>
     Private Sub ValeurMontree(b As Binding)
         If Not _sansEvenement.Contains(b) Then _modifies.Remove(b)
+        If b.Control IsNot Nothing Then _montrees(b) = Lire(b)
     End Sub
 End Class

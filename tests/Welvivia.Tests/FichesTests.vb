@@ -111,7 +111,8 @@ Public Class FichesTests
     End Sub
 
     <Fact>
-    Public Sub PreterPuisRendreUnLivre()
+    Public Sub PreterPuisRendreUnLivreApresUnRedemarrage()
+        Dim acquisLe As Date
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
                      NouvelleFiche(accueil, "Prêté")
@@ -124,15 +125,36 @@ Public Class FichesTests
                      Assert.Equal("Paul", fiche("Devises"))
                      Assert.Equal(1, fiche("Prété"))
                      Assert.Equal(Date.Today, CDate(fiche("PrétéLe")).Date)
+                     acquisLe = CDate(fiche("DateAcquisition"))
+                 End Sub)
+        SurFilUI(Sub()
+                     Dim accueil = Relancer(premiereActivation:=False)
                      Assert.Equal("Retour prêt", accueil.Button4.Text)
                      Repondre(DialogResult.Yes)
                      accueil.Button4.PerformClick()
-                     fiche = Fiches(accueil, "livres demo").Rows(0)
+                     Dim fiche = Fiches(accueil, "livres demo").Rows(0)
                      Assert.Equal(0, fiche("Prété"))
                      Assert.Equal(DBNull.Value, fiche("PrétéLe"))
                      Assert.Equal("", If(fiche("Devises"), "").ToString())
+                     ' The start and the return leave the fields nobody changed as they were.
+                     Assert.Equal(acquisLe, CDate(fiche("DateAcquisition")))
+                     Assert.Equal(0, accueil.MonnaieDataGridView.Rows(0).Cells("Prété").Value)
                      Assert.Equal("", accueil.DevisesComboBox.Text)
                      Assert.Equal("Prêter", accueil.Button4.Text)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UneDeuxiemeNouvelleFicheAvantEnregistrementGardeLaPremiereNumerotee()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     accueil.SaisieManuelleToolStripMenuItem.PerformClick()
+                     accueil.SaisieManuelleToolStripMenuItem.PerformClick()
+                     accueil.TextBoxParticularite.Text = "Deuxième"
+                     accueil.SaveEnregistrement()
+                     Assert.Equal({"1 livres demo ", "2 livres demo Deuxième"}, Fiches(accueil, "livres demo").Rows.Cast(Of DataRow)().OrderBy(Function(r) CInt(r("Seq"))).
+                                  Select(Function(r) r("Seq").ToString() & " " & r("COL_TYPE").ToString() & " " & r("Particularite").ToString()).ToArray())
+                     Assert.False(accueil.Presence_Lignes_Vides())
                  End Sub)
     End Sub
 

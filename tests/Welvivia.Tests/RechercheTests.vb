@@ -87,4 +87,16 @@ Public Class RechercheTests
                      Assert.Equal(4, Titres(accueil).Length)
                  End Sub)
     End Sub
+    <Fact>
+    Public Sub UneFicheDupliqueeSeTrouveParLaRechercheMulticritere()
+        SurFilUI(Sub()
+                     Dim accueil = Bibliotheque()
+                     accueil.MonnaieDataGridView.CurrentCell = accueil.MonnaieDataGridView.Rows(0).Cells("Titre")
+                     Repondre(DialogResult.Yes, DialogResult.OK)
+                     accueil.DupliquerTSMenu.PerformClick()
+                     RepondreAvec(Sub(f) CType(f, Welvivia.Filtres).ComboAuteur.Text = "", DialogResult.OK)
+                     accueil.FiltresCumulatifsToolStripMenuItem.PerformClick()
+                     Assert.Equal(5, Titres(accueil).Length)
+                 End Sub)
+    End Sub
 End Class
