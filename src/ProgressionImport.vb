@@ -3,7 +3,7 @@
 ''' (LabelPourcent) and its bar.
 ''' </summary>
 Public Class ProgressionImport
-    Inherits System.Windows.Forms.Form
+    Inherits FenetreSecondaireMono
 
     Friend WithEvents Lb As Label
     Friend WithEvents LabelPourcent As Label

@@ -7,7 +7,7 @@ Imports System.IO
 ''' window.
 ''' </summary>
 Public Class Recap
-    Inherits System.Windows.Forms.Form
+    Inherits FenetreSecondaireMono
 
     Friend WithEvents ButtonPlus As Button
     Friend WithEvents ButtonMoins As Button

@@ -3,7 +3,7 @@
 ''' LAB1 and LAB2 texts.
 ''' </summary>
 Public Class ReparationEnCours
-    Inherits System.Windows.Forms.Form
+    Inherits FenetreSecondaireMono
 
     Friend WithEvents Label1 As Label
     Friend WithEvents Label2 As Label

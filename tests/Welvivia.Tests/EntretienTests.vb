@@ -28,11 +28,24 @@ Public Class EntretienTests
     End Sub
 
     <Fact>
-    Public Sub LeCompactageGardeLesFiches()
+    Public Sub LeCompactageGardeLesFichesEtFermeSaFenetreDeProgression()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
                      Fiche(accueil, "A") : Fiche(accueil, "B")
-                     accueil.Compacter_la_Base(False, False)
+                     ' The main window shown as the program shows it, with ShowDialog.
+                     accueil.Hide()
+                     Dim progressions As Integer = -1
+                     Dim minuterie As New System.Windows.Forms.Timer() With {.Interval = 500}
+                     AddHandler minuterie.Tick, Sub()
+                                                    minuterie.Stop()
+                                                    accueil.Compacter_la_Base(True, False)
+                                                    Attendre()
+                                                    progressions = Application.OpenForms.OfType(Of Welvivia.ReparationEnCours)().Count()
+                                                    accueil.DialogResult = DialogResult.Cancel
+                                                End Sub
+                     minuterie.Start()
+                     accueil.ShowDialog()
+                     Assert.Equal(0, progressions)
                      Assert.True(accueil.DEJA_COMPACTEE)
                      Assert.False(File.Exists(Path.Combine(DossierDonnees, "Data", "DataBooksDB_COMPACTEE.mdb")))
                      Assert.Equal(2, Fiches(accueil, "livres demo").Rows.Count)
