@@ -54,4 +54,33 @@ Public Class DemarrageTests
                      Assert.False(accueil.PaysComboBox.Visible)
                  End Sub)
     End Sub
+    <Fact>
+    Public Sub UnEnteteDeposeSurUnAutrePrendSaPlaceEtLOrdreRevientAuDemarrage()
+        Dim attendu As String() = Nothing
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     For Each titre In {"Nana", "Dune"}
+                         accueil.NouvelEnregistrement()
+                         accueil.TextBoxParticularite.Text = titre
+                         accueil.SaveEnregistrement()
+                     Next
+                     Dim grille = accueil.MonnaieDataGridView
+                     Dim avant = Ordre(grille)
+                     ' The Genre header pressed, then released over the Auteur header.
+                     For Each geste In {("OnMouseDown", grille.Columns("Genre")), ("OnMouseUp", grille.Columns("Auteur"))}
+                         Dim entete = grille.GetCellDisplayRectangle(geste.Item2.Index, -1, False)
+                         GetType(DataGridView).GetMethod(geste.Item1, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(grille, {New MouseEventArgs(MouseButtons.Left, 1, entete.X + 10, entete.Y + 5, 0)})
+                     Next
+                     attendu = Ordre(grille)
+                     Dim auteur As Integer = Array.IndexOf(avant, "Auteur")
+                     Assert.Equal("Genre", attendu(auteur))
+                     Assert.Equal("Auteur", attendu(auteur + 1))
+                     Assert.Equal(avant.Where(Function(n) n <> "Genre").ToArray(), attendu.Where(Function(n) n <> "Genre").ToArray())
+                 End Sub)
+        SurFilUI(Sub() Assert.Equal(attendu, Ordre(Relancer().MonnaieDataGridView)))
+    End Sub
+
+    Private Shared Function Ordre(grille As DataGridView) As String()
+        Return grille.Columns.Cast(Of DataGridViewColumn)().Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).Select(Function(c) c.Name).ToArray()
+    End Function
 End Class
