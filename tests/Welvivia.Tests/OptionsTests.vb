@@ -115,6 +115,10 @@ Public Class OptionsTests
                      Using page As New Bitmap(image & ".png")
                          Dim lignesEncrees As Integer = Enumerable.Range(0, page.Height).Count(Function(y) Enumerable.Range(0, page.Width).Any(Function(x) page.GetPixel(x, y).GetBrightness() < 0.5))
                          Assert.True(lignesEncrees > 15, lignesEncrees & " inked lines")
+                         ' Landscape (the window's default): the table reaches the right margin, its last column printed.
+                         Assert.True(page.Width > page.Height)
+                         Dim droite As Integer = Enumerable.Range(0, page.Width).Last(Function(x) Enumerable.Range(0, page.Height).Any(Function(y) page.GetPixel(x, y).GetBrightness() < 0.5))
+                         Assert.True(droite > page.Width * 0.85, droite & " of " & page.Width)
                      End Using
                  End Sub)
     End Sub
