@@ -59,8 +59,9 @@ Partial Class Accueil
 
     ' Mono's DisplayIndex setter moves no other column, as .NET's does: it sorts the columns on their
     ' DisplayIndex, the value given shared with another column, and numbers them again. The value
-    ' given is found again here, the sort that Mono made being made with each value, and the columns
-    ' are put as .NET puts them: that column at that place, the others in their order.
+    ' given is found again here, the sort that Mono made being made with each value (the lowest, where
+    ' two give the same order), and the columns are put as .NET puts them: that column at that place,
+    ' the others in their order.
     Private _ordreColonnes As List(Of DataGridViewColumn)
     Private _placement As Boolean
 
