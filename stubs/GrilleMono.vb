@@ -85,10 +85,10 @@ Partial Class Accueil
         Dim avant As List(Of DataGridViewColumn) = _ordreColonnes
         _ordreColonnes = OrdreColonnes()
         If avant Is Nothing OrElse avant.Count <> _ordreColonnes.Count Then Return
-        Dim valeurs As IEnumerable(Of Integer) = Enumerable.Range(0, avant.Count).Where(Function(k) TriMono(avant, e.Column, k).SequenceEqual(_ordreColonnes))
-        If Not valeurs.Any() Then Return
+        Dim valeur As Integer = Enumerable.Range(0, avant.Count).Where(Function(k) TriMono(avant, e.Column, k).SequenceEqual(_ordreColonnes)).DefaultIfEmpty(-1).First()
+        If valeur < 0 Then Return
         Dim ordre As List(Of DataGridViewColumn) = avant.Where(Function(c) c IsNot e.Column).ToList()
-        ordre.Insert(valeurs.First(), e.Column)
+        ordre.Insert(valeur, e.Column)
         If ordre.SequenceEqual(_ordreColonnes) Then Return
         ' Each column numbered, then Mono's sorted list made again, without ties.
         Dim interne As Reflection.PropertyInfo = GetType(DataGridViewColumn).GetProperty("DisplayIndexInternal", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)

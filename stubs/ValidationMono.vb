@@ -257,8 +257,9 @@ Public Class BindingSourceMono
 
     ''' <summary>
     ''' Writes the fields bound to this source whose value the user or the program changed since
-    ''' their binding showed the row's, as .NET's CurrencyManager pulls them at EndCurrentEdit: an empty text is the binding's null value when that is "", an empty
-    ''' string in a text column, and not written (it doesn't parse) in another column.
+    ''' their binding showed the row's, as .NET's CurrencyManager pulls them at EndCurrentEdit: an
+    ''' empty text is the binding's null value when that is "", an empty string in a text column, and
+    ''' not written (it doesn't parse) in another column.
     ''' </summary>
     Friend Sub EcrireChamps(ligne As DataRowView)
         If ligne Is Nothing OrElse ligne.Row.RowState = DataRowState.Deleted OrElse ligne.Row.RowState = DataRowState.Detached Then Return
@@ -342,14 +343,17 @@ Public Class BindingSourceMono
         End If
         ' An empty field shows an empty list box, as in .NET; Mono's keeps a value selected. And a list
         ' box whose text was emptied shows the value selected again, as .NET's, whose emptied text
-        ' leaves no value selected; Mono's keeps the selection, and a new selection of the same value changes nothing.
+        ' leaves no value selected; Mono's keeps the selection, and selecting the same value again
+        ' changes nothing.
         Dim vue As DataRowView = TryCast(Courant(), DataRowView)
         Dim boite As ComboBox = TryCast(e.Binding.Control, ComboBox)
-        If boite IsNot Nothing AndAlso vue IsNot Nothing AndAlso TypeOf vue(e.Binding.BindingMemberInfo.BindingField) Is DBNull Then
-            boite.Text = ""
-        ElseIf boite IsNot Nothing AndAlso vue IsNot Nothing AndAlso boite.SelectedItem IsNot Nothing AndAlso Equals(boite.SelectedValue, vue(e.Binding.BindingMemberInfo.BindingField)) AndAlso
-            boite.Text <> boite.GetItemText(boite.SelectedItem) Then
-            boite.Text = boite.GetItemText(boite.SelectedItem)
+        If boite IsNot Nothing AndAlso vue IsNot Nothing Then
+            Dim valeur As Object = vue(e.Binding.BindingMemberInfo.BindingField)
+            If TypeOf valeur Is DBNull Then
+                boite.Text = ""
+            ElseIf boite.SelectedItem IsNot Nothing AndAlso Equals(boite.SelectedValue, valeur) AndAlso boite.Text <> boite.GetItemText(boite.SelectedItem) Then
+                boite.Text = boite.GetItemText(boite.SelectedItem)
+            End If
         End If
         _enAffichage.Remove(e.Binding)
         ValeurMontree(e.Binding)
