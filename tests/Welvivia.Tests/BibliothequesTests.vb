@@ -1,12 +1,6 @@
 ''' <summary>The libraries and the numbering of their records, through the main window's menus.</summary>
 Public Class BibliothequesTests
 
-    Private Shared Sub Fiche(accueil As Welvivia.Accueil, titre As String)
-        accueil.NouvelEnregistrement()
-        accueil.TextBoxParticularite.Text = titre
-        accueil.SaveEnregistrement()
-    End Sub
-
     Private Shared Function Numeros(accueil As Welvivia.Accueil, bibliotheque As String) As String()
         Return Fiches(accueil, bibliotheque).Rows.Cast(Of DataRow)().OrderBy(Function(r) CInt(r("Seq"))).Select(Function(r) r("Seq").ToString() & " " & CStr(r("Particularite"))).ToArray()
     End Function
@@ -23,7 +17,7 @@ Public Class BibliothequesTests
     Public Sub UneNouvelleBibliothequeNommeeUneFoisSOuvreEtSeRetrouveAuDemarrage()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
-                     Fiche(accueil, "Démo")
+                     EnregistrerFiches(accueil, "Démo")
                      Dim refus As Integer = 0
                      ' An empty name, then a name already used (in another case), are refused; then "Romans".
                      RepondreAvec(Sub(f)
@@ -40,7 +34,7 @@ Public Class BibliothequesTests
                      Assert.Equal("Romans", GetSetting("RxField", "ListItem", "NCC", ""))
                      Assert.Equal(0, accueil.MonnaieBindingSource.Count)
                      Assert.Equal("", accueil.TextBoxParticularite.Text)
-                     Fiche(accueil, "Germinal")
+                     EnregistrerFiches(accueil, "Germinal")
                      Assert.Equal({"1 Germinal"}, Numeros(accueil, "Romans"))
                      RepondreAvec(Sub(f) Choisir(f, "livres demo"), DialogResult.OK)
                      accueil.OuvrirUneCollectionToolStripMenuItem.PerformClick()
@@ -55,7 +49,7 @@ Public Class BibliothequesTests
                      Dim accueil = Demarrer()
                      accueil.SequenceTableAdapter.CreerNewCollection(0, "Romans", "")
                      accueil.SequenceTableAdapter.CreerNewCollection(0, "Vieux", "")
-                     Fiche(accueil, "A") : Fiche(accueil, "B") : Fiche(accueil, "C")
+                     EnregistrerFiches(accueil, "A", "B", "C")
                      RepondreAvec(Sub(f) Choisir(f, "Vieux"), DialogResult.OK, DialogResult.Yes)
                      accueil.SupprimerUneCollectionToolStripMenuItem.PerformClick()
                      Assert.DoesNotContain("Vieux", Welvivia.FenetreBibliotheque.Bibliotheques())
@@ -86,7 +80,7 @@ Public Class BibliothequesTests
     Public Sub RenumeroterUneFicheRefuseUnNumeroPrisPuisToutRenumeroter()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
-                     Fiche(accueil, "A") : Fiche(accueil, "B") : Fiche(accueil, "C")
+                     EnregistrerFiches(accueil, "A", "B", "C")
                      accueil.NaviguerVersFiche(3)
                      RepondreAvec(Sub(f)
                                       Saisir(f, "1") : CType(f, Welvivia.FenetreBibliotheque).ButtonOK.PerformClick()

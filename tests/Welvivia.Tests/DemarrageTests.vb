@@ -37,11 +37,7 @@ Public Class DemarrageTests
                      RepondreAvec(Sub(f) CType(f, Welvivia.NouvelleCollection).TextSaisie.Text = "Romans", DialogResult.OK)
                      Dim accueil = Demarrer(premiereActivation:=True)
                      Assert.Equal("Romans", accueil.NOM_WELVIVIA_COURANTE)
-                     For Each titre In {"Nana", "Dune"}
-                         accueil.NouvelEnregistrement()
-                         accueil.TextBoxParticularite.Text = titre
-                         accueil.SaveEnregistrement()
-                     Next
+                     EnregistrerFiches(accueil, "Nana", "Dune")
                      accueil.MonnaieDataGridView.Columns(1).Width = 222
                      RepondreAvec(Sub(f) CType(f, Welvivia.Options).ChampsAffiches(1).Checked = False, DialogResult.OK)
                      accueil.PersonnaliserToolStripMenuItem.PerformClick()
@@ -59,11 +55,7 @@ Public Class DemarrageTests
         Dim attendu As String() = Nothing
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
-                     For Each titre In {"Nana", "Dune"}
-                         accueil.NouvelEnregistrement()
-                         accueil.TextBoxParticularite.Text = titre
-                         accueil.SaveEnregistrement()
-                     Next
+                     EnregistrerFiches(accueil, "Nana", "Dune")
                      Dim grille = accueil.MonnaieDataGridView
                      Dim avant = Ordre(grille)
                      ' The Genre header pressed, then released over the Auteur header.

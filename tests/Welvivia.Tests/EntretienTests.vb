@@ -3,17 +3,11 @@ Imports System.IO
 ''' <summary>The care of the database: back up, restore, compact.</summary>
 Public Class EntretienTests
 
-    Private Shared Sub Fiche(accueil As Welvivia.Accueil, titre As String)
-        accueil.NouvelEnregistrement()
-        accueil.TextBoxParticularite.Text = titre
-        accueil.SaveEnregistrement()
-    End Sub
-
     <Fact>
     Public Sub UneSauvegardeRestaureeRameneUneFicheSupprimee()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
-                     Fiche(accueil, "Germinal")
+                     EnregistrerFiches(accueil, "Germinal")
                      RepondreAvec(Sub(f) CType(f, Welvivia.Sauvegarde).ButtonSauvegarder.PerformClick(), DialogResult.Cancel, DialogResult.OK)
                      accueil.SQLQueryToolStripMenuItem.PerformClick()
                      Dim copies = Directory.GetFiles(Path.Combine(DossierDonnees, "Sauvegardes"), "DataBooksDB_*.mdb")
@@ -31,7 +25,7 @@ Public Class EntretienTests
     Public Sub LeCompactageGardeLesFichesEtFermeSaFenetreDeProgression()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
-                     Fiche(accueil, "A") : Fiche(accueil, "B")
+                     EnregistrerFiches(accueil, "A", "B")
                      ' The main window shown as the program shows it, with ShowDialog.
                      accueil.Hide()
                      Dim progressions As Integer = -1

@@ -6,11 +6,7 @@ Imports System.Drawing.Printing
 Public Class OptionsTests
 
     Private Shared Sub Fiches(accueil As Welvivia.Accueil, nombre As Integer)
-        For i As Integer = 1 To nombre
-            accueil.NouvelEnregistrement()
-            accueil.TextBoxParticularite.Text = "Livre " & i
-            accueil.SaveEnregistrement()
-        Next
+        EnregistrerFiches(accueil, Enumerable.Range(1, nombre).Select(Function(i) "Livre " & i).ToArray())
     End Sub
 
     <Fact>

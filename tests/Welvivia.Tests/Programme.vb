@@ -149,6 +149,15 @@ Public Module Programme
         Return parent.Controls.OfType(Of Button)().Concat(parent.Controls.Cast(Of Control)().SelectMany(Function(c) Boutons(c)))
     End Function
 
+    ''' <summary>Records typed through the main window, a title each, each saved.</summary>
+    Public Sub EnregistrerFiches(accueil As Welvivia.Accueil, ParamArray titres() As String)
+        For Each titre In titres
+            accueil.NouvelEnregistrement()
+            accueil.TextBoxParticularite.Text = titre
+            accueil.SaveEnregistrement()
+        Next
+    End Sub
+
     ''' <summary>The records of a library as the program reads them back.</summary>
     Public Function Fiches(accueil As Welvivia.Accueil, bibliotheque As String) As Welvivia.MonnaieDBDataSet.MonnaieDataTable
         Dim table As New Welvivia.MonnaieDBDataSet.MonnaieDataTable()

@@ -59,11 +59,7 @@ Public Class TableurTests
     Public Sub LExportExcelEcritLesColonnesChoisiesDansLOrdreChoisi()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
-                     For Each titre In {"Germinal", "Dune"}
-                         accueil.NouvelEnregistrement()
-                         accueil.TextBoxParticularite.Text = titre
-                         accueil.SaveEnregistrement()
-                     Next
+                     EnregistrerFiches(accueil, "Germinal", "Dune")
                      RepondreAvec(Sub(f)
                                       Dim choix = CType(f, Welvivia.Options_Excel)
                                       For i As Integer = 0 To choix.ListeColonnes.Items.Count - 1
