@@ -7,7 +7,8 @@
 ' ColumnDisplayIndexChanged itself. The check
 ' box of a number is drawn here. And a right-click on one of several selected rows leaves them
 ' selected, as .NET's grid does, where Mono's, going on with the press, keeps the clicked cell alone.
-' A sort asked while the grid has no rows is applied to its list, as .NET's grid applies it.
+' A sort asked while the grid has no rows (at the start, or in an empty library) is applied to its
+' list, as .NET's grid applies it.
 Imports System.ComponentModel
 
 Partial Class Accueil
@@ -27,9 +28,7 @@ Partial Class Accueil
     Private Sub GrilleMono_MouseDown(sender As Object, e As MouseEventArgs) Handles MonnaieDataGridView.MouseDown
         _colonneSaisie = Nothing
         Dim cible As DataGridView.HitTestInfo = MonnaieDataGridView.HitTest(e.X, e.Y)
-        ' A press on a header's edge resizes the column, and is no drag.
-        If e.Button = MouseButtons.Left AndAlso cible.Type = DataGridViewHitTestType.ColumnHeader AndAlso MonnaieDataGridView.Cursor IsNot Cursors.SizeWE AndAlso
-            MonnaieDataGridView.AllowUserToOrderColumns Then _colonneSaisie = MonnaieDataGridView.Columns(cible.ColumnIndex)
+        If e.Button = MouseButtons.Left AndAlso cible.Type = DataGridViewHitTestType.ColumnHeader AndAlso MonnaieDataGridView.AllowUserToOrderColumns Then _colonneSaisie = MonnaieDataGridView.Columns(cible.ColumnIndex)
     End Sub
 
     ' Mono takes the release of a drag as a click on the header under it, which sorts on that column,
@@ -49,7 +48,9 @@ Partial Class Accueil
         _colonneSaisie = Nothing
         If _colonneNonTriee IsNot Nothing Then _colonneNonTriee.SortMode = DataGridViewColumnSortMode.Automatic
         _colonneNonTriee = Nothing
-        If saisie Is Nothing OrElse e.Button <> MouseButtons.Left Then Return
+        ' A press on a header's edge resizes the column (Mono's grid says so until its own release), and is no drag.
+        Dim redimensionnement As Boolean = CBool(GetType(DataGridView).GetField("column_resize_active", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(MonnaieDataGridView))
+        If saisie Is Nothing OrElse e.Button <> MouseButtons.Left OrElse redimensionnement Then Return
         Dim cible As DataGridView.HitTestInfo = MonnaieDataGridView.HitTest(e.X, e.Y)
         If cible.Type <> DataGridViewHitTestType.ColumnHeader OrElse cible.ColumnIndex = saisie.Index Then Return
         saisie.DisplayIndex = MonnaieDataGridView.Columns(cible.ColumnIndex).DisplayIndex
@@ -58,37 +59,50 @@ Partial Class Accueil
     End Sub
 
     ' Mono's DisplayIndex setter moves no other column, as .NET's does: it sorts the columns on their
-    ' DisplayIndex, the value given shared with another column, and numbers them again. The value
-    ' given is found again here, the sort that Mono made being made with each value (the lowest, where
-    ' two give the same order), and the columns are put as .NET puts them: that column at that place,
-    ' the others in their order.
+    ' DisplayIndex, the value given shared with another column, and numbers them again. The columns'
+    ' list hands that sort its array here, the value given still held, and it is kept; the columns
+    ' are then put as .NET puts them: that column at that place, the others in their order.
     Private _ordreColonnes As List(Of DataGridViewColumn)
     Private _placement As Boolean
+    Private ReadOnly _indexDonnes As New Dictionary(Of DataGridViewColumn, Integer)
+
+    Private Class ListeColonnesMono
+        Inherits ArrayList
+
+        Private ReadOnly _accueil As Accueil
+
+        Public Sub New(accueil As Accueil, colonnes As ICollection)
+            MyBase.New(colonnes)
+            _accueil = accueil
+        End Sub
+
+        ' Called by Mono's sort of the columns, before it numbers them again.
+        Public Overrides Function ToArray(type As Type) As Array
+            For Each colonne As DataGridViewColumn In Me
+                _accueil._indexDonnes(colonne) = colonne.DisplayIndex
+            Next
+            Return MyBase.ToArray(type)
+        End Function
+    End Class
 
     Private Function OrdreColonnes() As List(Of DataGridViewColumn)
         Return MonnaieDataGridView.Columns.Cast(Of DataGridViewColumn)().OrderBy(Function(c) c.DisplayIndex).ToList()
     End Function
 
-    ' The order that Mono's setter gives when the column takes that value in the order before.
-    Private Function TriMono(avant As List(Of DataGridViewColumn), colonne As DataGridViewColumn, valeur As Integer) As List(Of DataGridViewColumn)
-        Dim liste As New List(Of DataGridViewColumn)(MonnaieDataGridView.Columns.Cast(Of DataGridViewColumn)())
-        liste.Sort(Comparer(Of DataGridViewColumn).Create(Function(a, b) If(a Is colonne, valeur, avant.IndexOf(a)).CompareTo(If(b Is colonne, valeur, avant.IndexOf(b)))))
-        Return liste
-    End Function
-
     Private Sub GrilleMono_OrdreInitial(sender As Object, e As EventArgs) Handles MyBase.Load
         _ordreColonnes = OrdreColonnes()
+        Dim liste As Reflection.FieldInfo = GetType(BaseCollection).GetField("list", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        liste.SetValue(MonnaieDataGridView.Columns, New ListeColonnesMono(Me, CType(liste.GetValue(MonnaieDataGridView.Columns), ICollection)))
     End Sub
 
     Private Sub GrilleMono_PlacerColonne(sender As Object, e As DataGridViewColumnEventArgs) Handles MonnaieDataGridView.ColumnDisplayIndexChanged
         If _placement Then Return
         Dim avant As List(Of DataGridViewColumn) = _ordreColonnes
         _ordreColonnes = OrdreColonnes()
-        If avant Is Nothing OrElse avant.Count <> _ordreColonnes.Count Then Return
-        Dim valeur As Integer = Enumerable.Range(0, avant.Count).Where(Function(k) TriMono(avant, e.Column, k).SequenceEqual(_ordreColonnes)).DefaultIfEmpty(-1).First()
-        If valeur < 0 Then Return
+        Dim valeur As Integer
+        If avant Is Nothing OrElse avant.Count <> _ordreColonnes.Count OrElse Not _indexDonnes.TryGetValue(e.Column, valeur) Then Return
         Dim ordre As List(Of DataGridViewColumn) = avant.Where(Function(c) c IsNot e.Column).ToList()
-        ordre.Insert(valeur, e.Column)
+        ordre.Insert(Math.Min(valeur, ordre.Count), e.Column)
         If ordre.SequenceEqual(_ordreColonnes) Then Return
         ' Each column numbered, then Mono's sorted list made again, without ties.
         Dim interne As Reflection.PropertyInfo = GetType(DataGridViewColumn).GetProperty("DisplayIndexInternal", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
@@ -107,16 +121,28 @@ Partial Class Accueil
         MonnaieDataGridView.Invalidate()
     End Sub
 
-    ' A sort asked of the grid while it has no rows is applied to its list, as .NET's grid does; Mono's
-    ' leaves it, and the list is sorted at a later sort, under a new record being typed.
+    ' A sort asked of the grid while it has no rows (at the start, before the grid is bound, or in an
+    ' empty library) is applied to its list, as .NET's grid applies it; Mono's keeps the column without
+    ' sorting the list or showing the glyph. It is applied before the grid makes its rows, and before
+    ' a new record is added (the list would be sorted at a later sort, under the record being typed).
     Private Sub GrilleMono_TrierListeVide(sender As Object, e As AddingNewEventArgs) Handles MonnaieBindingSource.AddingNew
+        If MonnaieDataGridView.RowCount = 0 Then AppliquerTriEnAttente()
+    End Sub
+
+    Private Sub GrilleMono_TrierAvantLignes(sender As Object, e As EventArgs) Handles MonnaieDataGridView.HandleCreated
+        AppliquerTriEnAttente()
+    End Sub
+
+    Private Sub AppliquerTriEnAttente()
         Dim colonne As DataGridViewColumn = MonnaieDataGridView.SortedColumn
-        Dim gestionnaire As CurrencyManager = CType(BindingContext(MonnaieBindingSource), CurrencyManager)
-        Dim liste As IBindingList = TryCast(gestionnaire.List, IBindingList)
-        If MonnaieDataGridView.RowCount > 0 OrElse colonne Is Nothing OrElse Not colonne.IsDataBound OrElse liste Is Nothing OrElse Not liste.SupportsSorting Then Return
+        Dim liste As IBindingList = MonnaieBindingSource
+        If colonne Is Nothing OrElse colonne.HeaderCell.SortGlyphDirection <> SortOrder.None OrElse Not liste.SupportsSorting Then Return
+        ' The list's field of the column (the column itself is bound only once the grid has rows).
+        Dim champ As PropertyDescriptor = MonnaieBindingSource.GetItemProperties(Nothing).Find(colonne.DataPropertyName, False)
+        If champ Is Nothing Then Return
         Dim sens As ListSortDirection = If(MonnaieDataGridView.SortOrder = SortOrder.Descending, ListSortDirection.Descending, ListSortDirection.Ascending)
-        If liste.IsSorted AndAlso liste.SortProperty IsNot Nothing AndAlso liste.SortProperty.Name = colonne.DataPropertyName AndAlso liste.SortDirection = sens Then Return
-        liste.ApplySort(gestionnaire.GetItemProperties()(colonne.DataPropertyName), sens)
+        If Not liste.IsSorted OrElse liste.SortProperty Is Nothing OrElse liste.SortProperty.Name <> champ.Name OrElse liste.SortDirection <> sens Then liste.ApplySort(champ, sens)
+        colonne.HeaderCell.SortGlyphDirection = MonnaieDataGridView.SortOrder
     End Sub
 
     ' The rows selected when a right-click on one of them began, kept selected while the grid handles the press.

@@ -57,19 +57,37 @@ Public Class DemarrageTests
                      Dim accueil = Demarrer()
                      EnregistrerFiches(accueil, "Nana", "Dune")
                      Dim grille = accueil.MonnaieDataGridView
-                     Dim avant = Ordre(grille)
-                     ' The Genre header pressed, then released over the Auteur header.
-                     For Each geste In {("OnMouseDown", grille.Columns("Genre")), ("OnMouseUp", grille.Columns("Auteur"))}
-                         Dim entete = grille.GetCellDisplayRectangle(geste.Item2.Index, -1, False)
-                         GetType(DataGridView).GetMethod(geste.Item1, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(grille, {New MouseEventArgs(MouseButtons.Left, 1, entete.X + 10, entete.Y + 5, 0)})
+                     ' Genre dropped on Auteur (to the left), then Titre on Prix (to the right): each takes
+                     ' the target's place, the others keeping their order.
+                     For Each depot In {("Genre", "Auteur"), ("Titre", "Prix")}
+                         Dim avant = Ordre(grille).Where(Function(n) n <> depot.Item1).ToList()
+                         avant.Insert(Array.IndexOf(Ordre(grille), depot.Item2), depot.Item1)
+                         ' The header pressed, then released over the target's header.
+                         For Each geste In {("OnMouseDown", grille.Columns(depot.Item1)), ("OnMouseUp", grille.Columns(depot.Item2))}
+                             Dim entete = grille.GetCellDisplayRectangle(geste.Item2.Index, -1, False)
+                             GetType(DataGridView).GetMethod(geste.Item1, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(grille, {New MouseEventArgs(MouseButtons.Left, 1, entete.X + 10, entete.Y + 5, 0)})
+                         Next
+                         Assert.Equal(avant.ToArray(), Ordre(grille))
                      Next
                      attendu = Ordre(grille)
-                     Dim auteur As Integer = Array.IndexOf(avant, "Auteur")
-                     Assert.Equal("Genre", attendu(auteur))
-                     Assert.Equal("Auteur", attendu(auteur + 1))
-                     Assert.Equal(avant.Where(Function(n) n <> "Genre").ToArray(), attendu.Where(Function(n) n <> "Genre").ToArray())
                  End Sub)
         SurFilUI(Sub() Assert.Equal(attendu, Ordre(Relancer().MonnaieDataGridView)))
+    End Sub
+
+    <Fact>
+    Public Sub UnDemarrageMontreLesFichesDansLOrdreDesNumeros()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     EnregistrerFiches(accueil, "A", "B", "C")
+                     ' The first record renumbered 10: the database holds it first.
+                     accueil.NaviguerVersFiche(1)
+                     RepondreAvec(Sub(f) CType(f, Welvivia.FenetreBibliotheque).TextSaisie.Text = "10", DialogResult.OK)
+                     accueil.DeplacerTSMenu.PerformClick()
+                 End Sub)
+        SurFilUI(Sub()
+                     Dim grille = Relancer().MonnaieDataGridView
+                     Assert.Equal({2, 3, 10}, grille.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CInt(r.Cells("Num").Value)).ToArray())
+                 End Sub)
     End Sub
 
     Private Shared Function Ordre(grille As DataGridView) As String()
