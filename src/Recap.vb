@@ -28,6 +28,10 @@ Public Class Recap
         Afficher()
     End Sub
 
+    ' What the covers show: the mode, their size and each record's fields. They are made again only
+    ' when it changed, so that the click that activates the window finds the cover it was made on.
+    Private _montre As Object()
+
     ''' <summary>Shows the records of the grid, as a list or a mosaic.</summary>
     Friend Sub Afficher()
         Dim accueil As Accueil = My.Forms.Accueil
@@ -35,6 +39,13 @@ Public Class Recap
         Text = If(mosaique, "Couvertures - ", "Aperçu des couvertures - ") & accueil.NOM_WELVIVIA_COURANTE &
             If(accueil.CHAMPS_FILTRE_RECAP = "Afficher tout" OrElse accueil.CHAMPS_FILTRE_RECAP = "", "",
                " (" & accueil.CHAMPS_FILTRE_RECAP & " : " & accueil.VALEUR_FILTRE_RECAP & ")")
+        Dim montre As New List(Of Object) From {mosaique, HauteurCouverture}
+        For Each fiche As DataRowView In accueil.MonnaieBindingSource.List
+            montre.AddRange({fiche("Seq"), fiche("Particularite"), fiche("Pays"), fiche("Avers")})
+        Next
+        ' A cover read again is another array of the same bytes.
+        If Collections.StructuralComparisons.StructuralEqualityComparer.Equals(_montre, montre.ToArray()) Then Return
+        _montre = montre.ToArray()
         Vignettes.SuspendLayout()
         For Each ancien As Control In Vignettes.Controls.Cast(Of Control)().ToList()
             ancien.Dispose()

@@ -56,6 +56,29 @@ Public Class FenetresTests
     End Sub
 
     <Fact>
+    Public Sub UnClicSurUneCouvertureQuiActiveLaFenetreOuvreSaFiche()
+        SurFilUI(Sub()
+                     Dim accueil = Demarrer()
+                     Fiche(accueil, "Germinal", "Zola", True)
+                     Fiche(accueil, "Dune", "Herbert", True)
+                     accueil.TableauRécapitulatifToolStripMenuItem.PerformClick()
+                     Attendre()
+                     Dim recap = accueil.FrmRecap
+                     ' Record 1's cover, while record 2, the last saved, is shown.
+                     Dim couverture = recap.Vignettes.Controls(0).Controls.OfType(Of PictureBox)().Single()
+                     ' The main window active, then the click on the cover activates the summary.
+                     accueil.Activate()
+                     Attendre()
+                     recap.Activate()
+                     Attendre()
+                     Assert.False(couverture.IsDisposed)
+                     GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(couverture, {EventArgs.Empty})
+                     Assert.Equal(1, CInt(accueil.MonnaieDataGridView.CurrentRow.Cells("Num").Value))
+                     Assert.Equal("Germinal", accueil.TextBoxParticularite.Text)
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub UnFichierImageParFicheQuiAUneCouverture()
         SurFilUI(Sub()
                      Dim accueil = Demarrer()
