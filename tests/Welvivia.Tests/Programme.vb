@@ -11,6 +11,24 @@ Imports System.Threading
 ''' </summary>
 Public Module Programme
 
+    ''' <summary>
+    ''' At the end of the run the runner unloads the tests' AppDomain, and Mono aborts its threads. Its
+    ''' timer thread, aborted while it sorts its timers (Mono's registry, behind GetSetting and
+    ''' SaveSetting, starts one at each write), wraps the abort in an InvalidOperationException, and the
+    ''' unload never ends. The timers are dropped as the unload begins: that thread has nothing left to
+    ''' sort. (A pending write of the registry is made by its key's finalizer.)
+    ''' </summary>
+    Sub New()
+        AddHandler AppDomain.CurrentDomain.DomainUnload,
+            Sub()
+                Dim planificateur As Type = GetType(Threading.Timer).GetNestedType("Scheduler", BindingFlags.NonPublic)
+                Dim instance As Object = planificateur.GetProperty("Instance", BindingFlags.Static Or BindingFlags.Public).GetValue(Nothing)
+                SyncLock instance
+                    CType(planificateur.GetField("list", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(instance), IList).Clear()
+                End SyncLock
+            End Sub
+    End Sub
+
     Public ReadOnly Property DossierDonnees As String
         Get
             Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "MesLivres")
