@@ -39,13 +39,11 @@ Public Class Recap
         Text = If(mosaique, "Couvertures - ", "Aperçu des couvertures - ") & accueil.NOM_WELVIVIA_COURANTE &
             If(accueil.CHAMPS_FILTRE_RECAP = "Afficher tout" OrElse accueil.CHAMPS_FILTRE_RECAP = "", "",
                " (" & accueil.CHAMPS_FILTRE_RECAP & " : " & accueil.VALEUR_FILTRE_RECAP & ")")
-        Dim montre As New List(Of Object) From {mosaique, HauteurCouverture}
-        For Each fiche As DataRowView In accueil.MonnaieBindingSource.List
-            montre.AddRange({fiche("Seq"), fiche("Particularite"), fiche("Pays"), fiche("Avers")})
-        Next
+        Dim montre As Object() = {mosaique, HauteurCouverture}.Concat(accueil.MonnaieBindingSource.List.Cast(Of DataRowView)().SelectMany(
+            Function(fiche) {fiche("Seq"), fiche("Particularite"), fiche("Pays"), fiche("Avers")})).ToArray()
         ' A cover read again is another array of the same bytes.
-        If Collections.StructuralComparisons.StructuralEqualityComparer.Equals(_montre, montre.ToArray()) Then Return
-        _montre = montre.ToArray()
+        If Collections.StructuralComparisons.StructuralEqualityComparer.Equals(_montre, montre) Then Return
+        _montre = montre
         Vignettes.SuspendLayout()
         For Each ancien As Control In Vignettes.Controls.Cast(Of Control)().ToList()
             ancien.Dispose()
