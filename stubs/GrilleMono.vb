@@ -3,7 +3,7 @@
 ' column header can't be dragged onto another (AllowUserToOrderColumns), so no column moves, and a
 ' column given a DisplayIndex leaves the others where they were. Here a number is shown as a check,
 ' a header pressed then released over another header takes that one's place, as .NET's drag does,
-' without sorting, and the others move as .NET moves them: the grid then raises
+' without sorting (none is dropped between the frozen columns and the others), and the others move as .NET moves them: the grid then raises
 ' ColumnDisplayIndexChanged itself. The check
 ' box of a number is drawn here. And a right-click on one of several selected rows leaves them
 ' selected, as .NET's grid does, where Mono's, going on with the press, keeps the clicked cell alone.
@@ -52,7 +52,8 @@ Partial Class Accueil
         Dim redimensionnement As Boolean = CBool(GetType(DataGridView).GetField("column_resize_active", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(MonnaieDataGridView))
         If saisie Is Nothing OrElse e.Button <> MouseButtons.Left OrElse redimensionnement Then Return
         Dim cible As DataGridView.HitTestInfo = MonnaieDataGridView.HitTest(e.X, e.Y)
-        If cible.Type <> DataGridViewHitTestType.ColumnHeader OrElse cible.ColumnIndex = saisie.Index Then Return
+        ' The frozen columns and the others are two groups, and no column is dropped from one to the other, as in .NET.
+        If cible.Type <> DataGridViewHitTestType.ColumnHeader OrElse cible.ColumnIndex = saisie.Index OrElse MonnaieDataGridView.Columns(cible.ColumnIndex).Frozen <> saisie.Frozen Then Return
         saisie.DisplayIndex = MonnaieDataGridView.Columns(cible.ColumnIndex).DisplayIndex
         ' Mono's grid draws its headers again only when told.
         MonnaieDataGridView.Invalidate()
