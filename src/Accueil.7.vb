@@ -344,7 +344,6 @@ Partial Public Class Accueil
             MatièreComboBox.Text = CAvant(6)
             CouleurComboBox.Text = CAvant(7)
             NotesTextBox.Text = CAvant(8)
-            QuantitéTextBox.Text = CAvant(9)
             txtboxNbTirages.Text = CAvant(10)
             TxtboxDiametre.Text = CAvant(11)
             txtboxPoid.Text = CAvant(12)
@@ -372,6 +371,8 @@ Partial Public Class Accueil
                 CheckBoxPossession.CheckState = CheckState.Unchecked
                 CheckBoxPossession.Checked = False
             End If
+            ' Written once Possession is ticked, whose handler writes the default quantity.
+            QuantitéTextBox.Text = CAvant(9)
 
             If NAVANT(2) Then
                 CheckBoxPercee.CheckState = CheckState.Checked

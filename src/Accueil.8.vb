@@ -289,6 +289,7 @@ Partial Public Class Accueil
             MonnaieTableAdapter.FillByCOLLECTYPE(Me.MonnaieDBDataSet.Monnaie, NOM_WELVIVIA_COURANTE)
 
             MonnaieDataGridView.Sort(Num, System.ComponentModel.ListSortDirection.Ascending)
+            maj_total()
 
             MonnaieTableAdapter.Dispose()
 

@@ -40,6 +40,7 @@ Public Class RechercheTests
                      Assert.Equal("2", accueil.ToolStripNbTotal.Text)
                      accueil.AfficherToutToolStripMenuItem.PerformClick()
                      Assert.Equal(4, Titres(accueil).Length)
+                     Assert.Equal("4", accueil.ToolStripNbTotal.Text)
                      accueil.RéappliquerDerniereRechercheToolStripMenuItem.PerformClick()
                      Assert.Equal({"Germinal", "Nana"}, Titres(accueil))
                  End Sub)
@@ -92,11 +93,15 @@ Public Class RechercheTests
         SurFilUI(Sub()
                      Dim accueil = Bibliotheque()
                      accueil.MonnaieDataGridView.CurrentCell = accueil.MonnaieDataGridView.Rows(0).Cells("Titre")
+                     ' An owned book with 3 copies, where the default quantity is 1: its copy has 3 too.
+                     accueil.QuantitéTextBox.Text = "3"
+                     accueil.SaveEnregistrement()
                      Repondre(DialogResult.Yes, DialogResult.OK)
                      accueil.DupliquerTSMenu.PerformClick()
                      RepondreAvec(Sub(f) CType(f, Welvivia.Filtres).ComboAuteur.Text = "", DialogResult.OK)
                      accueil.FiltresCumulatifsToolStripMenuItem.PerformClick()
                      Assert.Equal(5, Titres(accueil).Length)
+                     Assert.Equal({"3", "3"}, accueil.MonnaieBindingSource.List.Cast(Of DataRowView)().Where(Function(r) CStr(r("Particularite")) = "Germinal").Select(Function(r) CStr(r("Qtite"))).ToArray())
                  End Sub)
     End Sub
 End Class
