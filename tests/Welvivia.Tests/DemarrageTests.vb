@@ -62,7 +62,7 @@ Public Class DemarrageTests
                      ' frozen column, moves nothing.
                      For Each depot In {("Genre", "Auteur"), ("Titre", "Prix"), ("Collection", "Num")}
                          Dim avant = Ordre(grille).Where(Function(n) n <> depot.Item1).ToList()
-                         avant.Insert(If(depot.Item2 = "Num", Array.IndexOf(Ordre(grille), depot.Item1), Array.IndexOf(Ordre(grille), depot.Item2)), depot.Item1)
+                         avant.Insert(Array.IndexOf(Ordre(grille), If(depot.Item2 = "Num", depot.Item1, depot.Item2)), depot.Item1)
                          ' The header pressed, then released over the target's header.
                          For Each geste In {("OnMouseDown", grille.Columns(depot.Item1)), ("OnMouseUp", grille.Columns(depot.Item2))}
                              Dim entete = grille.GetCellDisplayRectangle(geste.Item2.Index, -1, False)
