@@ -49,12 +49,13 @@ Partial Public Class Accueil
             Dim ind As Integer
 
             Dim borderline = oServiceManager.Bridge_GetStruct("com.sun.star.table.BorderLine")
-            borderline.Color = RGB(0, 0, 255)
+            ' Calc reads a colour as &HRRGGBB, where RGB gives &HBBGGRR: &HFF is blue.
+            borderline.Color = &HFF
             borderline.InnerLineWidth = 0
             borderline.OuterLineWidth = 26
             borderline.LineDistance = 24
             Dim borderline2 = oServiceManager.Bridge_GetStruct("com.sun.star.table.BorderLine")
-            borderline.Color = RGB(0, 0, 255)
+            borderline.Color = &HFF
             borderline.InnerLineWidth = 0
             borderline.OuterLineWidth = 0
             borderline.LineDistance = 0
@@ -90,7 +91,7 @@ Partial Public Class Accueil
                     oCell.SetString(cellule.HeaderText)
                     ' cellule en couleur
                     oCell = oSheet.getcellbyposition(k, 0)
-                    oCell.SetPropertyValue("CellBackColor", RGB(&H42, &HEF, &HF9))
+                    oCell.SetPropertyValue("CellBackColor", &H42EFF9)
                     ' texte en gras
                     oCell = oSheet.getCellByPosition(k, 0)
                     ' 150 is the UNO font weight for bold.
@@ -272,7 +273,7 @@ Partial Public Class Accueil
 
                 TraitementVBC = ShellExecute(0, "Open", lien, "", "", 1)
             Catch ex2 As Exception
-                EnvoyerPHP2("ERREUR-LancerPageWeb3-2", ex.Message)
+                EnvoyerPHP2("ERREUR-LancerPageWeb3-2", ex2.Message)
             End Try
         End Try
     End Sub

@@ -104,6 +104,7 @@ Partial Public Class Accueil
             End Try
             If oki = False Then
                 MsgBox("Cette fonction nécessite OpenOffice Calc sur votre PC." & vbCrLf & "Vérifiez que l'application est correctement installée.")
+                conn.Close()
                 Exit Sub
             End If
 
@@ -123,6 +124,7 @@ Partial Public Class Accueil
                 oSheet = ObjDoc.Sheets.getByIndex(0)
             Catch ex As Exception
                 MsgBox("format de fichier non valide")
+                conn.Close()
                 Exit Sub
             End Try
 
@@ -601,6 +603,7 @@ Partial Public Class Accueil
                 MsgBox(Str(Ligne - 2 - NoErreur) & " ligne(s) importée(s) avec succès")
             End If
         End If
+        conn.Close()
 
     End Sub
 

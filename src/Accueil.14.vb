@@ -41,6 +41,8 @@ Partial Public Class Accueil
                 End If
                 DossierSauvegarde = Path.GetTempPath & "sc"
                 bmp.Save(DossierSauvegarde & Path.DirectorySeparatorChar & System.IO.Path.GetFileName(ImagePath), ImageFormat.Jpeg)
+                g.Dispose()
+                bmp.Dispose()
                 ' The read below now uses the resized JPEG. If resizing fails first, the original
                 ' file is stored.
                 ImagePath = DossierSauvegarde & Path.DirectorySeparatorChar & System.IO.Path.GetFileName(ImagePath)
@@ -48,6 +50,7 @@ Partial Public Class Accueil
             Catch ex As Exception
             End Try
         End If
+        MemoryImage.Dispose()
 
 
         Try

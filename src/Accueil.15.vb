@@ -70,7 +70,7 @@ Partial Public Class Accueil
         ' The whole import runs under en-US so that numbers and dates read from cells become
         ' text with "." decimals and month/day order. The price, tome and date conversions
         ' below rely on this. Every way out of this method sets the culture to fr-FR
-        ' afterwards, so any new early exit must do the same.
+        ' afterwards and closes the connection, so any new early exit must do the same.
         Thread.CurrentThread.CurrentCulture = usCulture
 
         Dim MesDocuments As String = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
@@ -104,6 +104,7 @@ Partial Public Class Accueil
 
                     usCulture = CultureInfo.CreateSpecificCulture("fr-FR")
                     Thread.CurrentThread.CurrentCulture = usCulture
+                    myConnection.Close()
                     Exit Sub
                 End Try
             End Try
@@ -125,6 +126,8 @@ Partial Public Class Accueil
 
                 usCulture = CultureInfo.CreateSpecificCulture("fr-FR")
                 Thread.CurrentThread.CurrentCulture = usCulture
+                xlApp.Quit()
+                myConnection.Close()
                 Exit Sub
             End Try
             ' Only the first worksheet is read.
@@ -808,6 +811,7 @@ x:                  Col += 1
             xlWorkBook.Close(, , )
 
             xlWorksheet = Nothing
+            xlApp.Quit()
             xlApp = Nothing
 
             'Raffraichit les listes si  élément nouveau a été ajouté
@@ -830,6 +834,7 @@ x:                  Col += 1
                 MsgBox(Str(Ligne - 2 - Compt) + " ligne(s) importée(s) avec succès")
             End If
         End If
+        myConnection.Close()
         usCulture = CultureInfo.CreateSpecificCulture("fr-FR")
         Thread.CurrentThread.CurrentCulture = usCulture
     End Sub

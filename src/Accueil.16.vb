@@ -579,13 +579,16 @@ Partial Public Class Accueil
                 Fait = True
             Else
 
-                If Ls_Sort.Contains(Ls_NomCol) Then
+                ' The column is looked for as a whole item of the list, so Prété is not found in
+                ' PrétéLe.
+                If Ls_Sort.Contains(Ls_NomCol & " ASC") Or (", " & Ls_Sort & ",").Contains(", " & Ls_NomCol & ",") Then
                     If Ls_Sort.Contains(Ls_NomCol & " ASC") Then
                         'si le champ est deja trié sort croissant passe en sort decroissant pour ce champ
                         Ls_Sort = Ls_Sort.Replace(Ls_NomCol & " ASC", Ls_NomCol & " DESC")
                         Fait = True
                     Else
-                        Ls_Sort = Ls_Sort.Replace(Ls_NomCol, Ls_NomCol & " DESC") ' on ne sait pas, on se suppose un sort ASC
+                        Ls_Sort = (", " & Ls_Sort & ",").Replace(", " & Ls_NomCol & ",", ", " & Ls_NomCol & " DESC,") ' on ne sait pas, on se suppose un sort ASC
+                        Ls_Sort = Ls_Sort.Substring(2, Ls_Sort.Length - 3)
                         Fait = True ' sort sans DESC donc colonne Ls_NomCol trié ASC
                     End If
                 End If

@@ -189,9 +189,7 @@ Partial Public Class Accueil
         ElseIf Trim(TextBoxClasseur.Text) <> "" Then
             ' Faire la recherche avec le classeur
             chaine = Trim(TextBoxClasseur.Text)
-            ' Spaces become '+', and other characters go into the URL as typed, unlike the first
-            ' branch.
-            chaine = Replace(chaine, " ", "+")
+            chaine = System.Uri.EscapeDataString(chaine)
             LancerPageWeb3("https://www.google.fr/search?hl=fr&tbm=isch&q=" & chaine)
         Else
             MsgBox("Pour que la recherche soit possible un des deux champs 'Titre' ou 'ISBN' doit être renseigné", vbInformation)

@@ -433,6 +433,7 @@ Partial Public Class Accueil
                 Dim xg = ex.Message
             End Try
         End If
+        webClientx.Dispose()
 
 
         Dim Result As String = ""
@@ -450,10 +451,16 @@ Partial Public Class Accueil
         R_Version_Courante = ConvertNumerique(VERSION_COURANTE)
 
         ' The indicators are shown only for a strictly greater version; equal or lower values
-        ' change nothing.
+        ' change nothing. They are changed on the window's thread; before the window has a handle,
+        ' or once it is closed, BeginInvoke throws and nothing changes.
         If R_New_Version > R_Version_Courante Then
-            ToolStripNewVersionDispo.Visible = True
-            ToolStripStatusLabel1.Visible = True
+            Try
+                Me.BeginInvoke(Sub()
+                                   ToolStripNewVersionDispo.Visible = True
+                                   ToolStripStatusLabel1.Visible = True
+                               End Sub)
+            Catch ex As Exception
+            End Try
         End If
 
     End Sub

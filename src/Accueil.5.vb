@@ -189,7 +189,8 @@ Partial Public Class Accueil
 
 
         ' If any step here throws, the steps after it are skipped, so totals and sequence are then
-        ' not refreshed.
+        ' not refreshed, and the error is shown. A row already renumbered or moved in the database
+        ' by another step (a concurrency violation) is left to the refill that follows that step.
         Try
 
             Me.Validate()
@@ -202,8 +203,9 @@ Partial Public Class Accueil
 
             Me.SequenceTableAdapter.MettreAJourSequence(NewID, NOM_WELVIVIA_COURANTE)
 
+        Catch ex As DBConcurrencyException
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Erreur")
         End Try
 
 

@@ -357,9 +357,10 @@ Partial Public Class Accueil
             ' Recorded only when the whole export got through without an exception.
             SaveSetting("RxField", "ListItem", "TEXP", "E")
         Catch exc As Exception
-            ' Any failure after Excel started lands here; spaces in the message become
-            ' underscores. Excel is already visible and stays open with whatever was written.
+            ' Any failure after Excel started lands here and is shown; spaces in the reported
+            ' message become underscores. Excel stays open with whatever was written.
             EnvoyerPHP2("EXCEL_ERREUR", Replace(exc.Message, " ", "_"))
+            MsgBox(exc.Message, MsgBoxStyle.Critical, "Erreur")
         End Try
         Thread.CurrentThread.CurrentCulture = CultureInfo.CreateSpecificCulture("fr-FR")
     End Sub

@@ -27,7 +27,7 @@ Partial Public Class Accueil
         ' By this point a comma has already become ".", so this test covers both separators. It
         ' refuses a separator as the first character or a second one: "12" plus "," gives "12.",
         ' while "" plus "." is refused.
-        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, TextBox).Text.IndexOf(".") > 0 Or CType(sender, TextBox).Text = "") Then
+        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, TextBox).Text.IndexOf(".") >= 0 Or CType(sender, TextBox).Text = "") Then
             e.Handled = True
         End If
 
@@ -402,14 +402,15 @@ Partial Public Class Accueil
 
 
             ' Validate pushes pending control edits into the binding, and EndEdit commits the row
-            ' before Update writes it. Errors are ignored, and the success message is shown
-            ' regardless.
+            ' before Update writes it. An error is shown in place of the success message.
             Try
                 Me.Validate()
                 Me.MonnaieBindingSource.EndEdit()
                 Me.MonnaieTableAdapter.Update(Me.MonnaieDBDataSet.Monnaie)
                 maj_total()
-            Catch
+            Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Critical, "Erreur")
+                Exit Sub
             End Try
             Me.MonnaieDataGridView.ClearSelection()
 

@@ -136,8 +136,8 @@ Partial Public Class Accueil
 
         If MonnaieDataGridView.Rows.Count = 0 Then Exit Sub
 
-        ' FLAG_SUP_ADD stays True for the whole deletion. The save errors are caught inside, so
-        ' the reset at the end always runs.
+        ' FLAG_SUP_ADD stays True for the whole deletion. The save errors are caught and shown
+        ' inside, so the reset at the end always runs.
         FLAG_SUP_ADD = True
 
         ' Turns cell selection into row selection. Any row with at least one selected cell becomes
@@ -175,6 +175,7 @@ Partial Public Class Accueil
                     LASEQUENCE = Me.MonnaieTableAdapter.ScalarQuery(NOM_WELVIVIA_COURANTE)
                     Me.SequenceTableAdapter.MettreAJourSequence(LASEQUENCE, NOM_WELVIVIA_COURANTE)
                 Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Critical, "Erreur")
                 End Try
 
             End If
@@ -194,6 +195,7 @@ Partial Public Class Accueil
                     LASEQUENCE = Me.MonnaieTableAdapter.ScalarQuery(NOM_WELVIVIA_COURANTE)
                     Me.SequenceTableAdapter.MettreAJourSequence(LASEQUENCE, NOM_WELVIVIA_COURANTE)
                 Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Critical, "Erreur")
                 End Try
             End If
 
@@ -506,12 +508,13 @@ Partial Public Class Accueil
 
 
             ' The paired arguments are passed as lower and upper values. Any error, including a
-            ' failed CInt, is swallowed, and maj_total is then skipped.
+            ' failed CInt, is shown, and maj_total is then skipped.
             Me.MonnaieTableAdapter.FillByRequeteComplexe(Me.MonnaieDBDataSet.Monnaie, SPAYS, CInt(SPOSSESSION1), CInt(SPOSSESSION2), STHEME, SDESIGNATION, SANNEE, CInt(SDOUBLE1), CInt(SDOUBLE2), SREF, SSTATUT, NOM_WELVIVIA_COURANTE, CInt(SPRETE1), CInt(SPRETE2))
             Me.MonnaieTableAdapter.Dispose()
             maj_total()
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Erreur")
         End Try
     End Sub
     Private Sub ToolStripSplitButton2_MouseHover(sender As Object, e As EventArgs)
@@ -580,9 +583,9 @@ Partial Public Class Accueil
             e.KeyChar = "."
         End If
 
-        ' A decimal point is rejected when the box is empty or already holds a "." after its first
-        ' character. A comma is converted to "." before this test.
-        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, TextBox).Text.IndexOf(".") > 0 Or CType(sender, TextBox).Text = "") Then
+        ' A decimal point is rejected when the box is empty or already holds a ".", even as its
+        ' first character. A comma is converted to "." before this test.
+        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, TextBox).Text.IndexOf(".") >= 0 Or CType(sender, TextBox).Text = "") Then
             e.Handled = True
         End If
     End Sub

@@ -151,8 +151,8 @@ Partial Public Class Accueil
         ' The default button is No, so pressing Enter on the warning cancels the reset.
         If okrep = DialogResult.Yes Then
 
-            ' Any exception is swallowed with no message; if it happens after the copy, the
-            ' database is already reset but the application does not restart.
+            ' Any exception is shown; if it happens after the copy, the database is already reset
+            ' but the application does not restart.
             Try
 
                 ' Overwrites the working database with the shipped template, losing every
@@ -177,7 +177,7 @@ Partial Public Class Accueil
                 RESTAURE_EXIT = True
                 Me.Close()
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Critical, "Erreur")
             End Try
 
         End If
@@ -252,7 +252,7 @@ Partial Public Class Accueil
 
         ' A second separator, or one typed into an empty field, is dropped without a message.
         ' Example: "12" then "," gives "12."; "12.5" then "." and "" then "," are refused.
-        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, System.Windows.Forms.TextBox).Text.IndexOf(".") > 0 Or CType(sender, System.Windows.Forms.TextBox).Text = "") Then
+        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, System.Windows.Forms.TextBox).Text.IndexOf(".") >= 0 Or CType(sender, System.Windows.Forms.TextBox).Text = "") Then
             e.Handled = True
         End If
 
@@ -283,7 +283,7 @@ Partial Public Class Accueil
 
         End If
 
-        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, System.Windows.Forms.TextBox).Text.IndexOf(".") > 0 Or CType(sender, System.Windows.Forms.TextBox).Text = "") Then
+        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, System.Windows.Forms.TextBox).Text.IndexOf(".") >= 0 Or CType(sender, System.Windows.Forms.TextBox).Text = "") Then
             e.Handled = True
         End If
     End Sub
@@ -316,7 +316,7 @@ Partial Public Class Accueil
 
         End If
 
-        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, System.Windows.Forms.TextBox).Text.IndexOf(".") > 0 Or CType(sender, System.Windows.Forms.TextBox).Text = "") Then
+        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, System.Windows.Forms.TextBox).Text.IndexOf(".") >= 0 Or CType(sender, System.Windows.Forms.TextBox).Text = "") Then
             e.Handled = True
         End If
     End Sub
@@ -345,7 +345,7 @@ Partial Public Class Accueil
 
         End If
 
-        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, System.Windows.Forms.TextBox).Text.IndexOf(".") > 0 Or CType(sender, System.Windows.Forms.TextBox).Text = "") Then
+        If (Asc(e.KeyChar) = 44 Or Asc(e.KeyChar) = 46) And (CType(sender, System.Windows.Forms.TextBox).Text.IndexOf(".") >= 0 Or CType(sender, System.Windows.Forms.TextBox).Text = "") Then
             e.Handled = True
         End If
     End Sub

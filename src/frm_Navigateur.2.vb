@@ -62,7 +62,7 @@ Partial Public Class frm_Navigateur
         End If
 
         ' Three digits after "&#x" are read as hexadecimal.
-        Dim regHHH As New Regex("&#x([0-9]{3});", RegexOptions.IgnoreCase)
+        Dim regHHH As New Regex("&#x([0-9a-fA-F]{3});", RegexOptions.IgnoreCase)
         If regHHH.IsMatch(e_txt) Then
             For Each mat As Match In regHHH.Matches(e_txt)
                 Try

@@ -14,15 +14,15 @@ Partial Public Class frm_Navigateur
 		Dim s As String
 
 
-		' The string is trimmed first so that positions read through Trim(str) line up with
-		' positions removed from str, as long as no blank ends up at either end.
+		' The string is trimmed first; positions are then read and removed in str itself, so a
+		' blank left at either end by a removal does not shift them.
 		str = Trim_complexe(str)
 		s = str
 		Try
 			Do
 				' Mid is 1-based, so the inner loop keeps deleting while the character at position
 				' i is a '?'. A run such as "a???b" is cleared before i moves on.
-				Do While Asc(Mid(Trim(str), i, 1)) = 63
+				Do While Asc(Mid(str, i, 1)) = 63
 					' Remove is 0-based while Mid is 1-based, hence i - 1. For "a?b" with i = 2,
 					' index 1 is removed and the result is "ab".
 					str = str.Remove(i - 1, 1)

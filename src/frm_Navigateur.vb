@@ -326,6 +326,8 @@ Partial Public Class frm_Navigateur
             If EXTRACTION_HTML_DATE.Length < 5 Then
                 FrmIMPORT.TextParution.Text = Trim2(ConvertStringEnAnnee(EXTRACTION_HTML_DATE))
                 FrmIMPORT.CheckDateParution.Checked = Trim(FrmIMPORT.TextParution.Text) <> ""
+            Else
+                EXTRACTION_HTML_DATE = ""
             End If
         End If
 

@@ -2,7 +2,7 @@
 ' can't be had here: only the members the program calls. A workbook holds its cells in memory;
 ' Workbooks.Open reads a real .xls or .xlsx file through ExcelDataReader; making the application visible
 ' (or handing it to the user) writes the active sheet to a CSV file in the temp folder, numbered, and
-' says where; a picture stands in its cell as its file's path.
+' says where; a picture stands in its cell as its file's path; Quit closes the workbooks.
 Imports System.IO
 Imports System.Text
 
@@ -33,6 +33,10 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 Return _classeurs
             End Get
         End Property
+
+        Public Sub Quit()
+            _classeurs.Liste.Clear()
+        End Sub
 
         ''' <summary>What showing a sheet means here: the sheet written as CSV in the temp folder.</summary>
         Private Sub Montrer()

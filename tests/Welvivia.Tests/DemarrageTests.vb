@@ -28,6 +28,14 @@ Public Class DemarrageTests
                      Assert.Equal("Le Rouge et le Noir", lues.Rows(0)("Particularite"))
                      Assert.Equal(1, lues.Rows(0)("Seq"))
                      Assert.Equal("livres demo", lues.Rows(0)("COL_TYPE"))
+                     ' A save that the database refuses says so.
+                     RefuserLesEcritures(accueil, "UPDATE")
+                     accueil.TextBoxParticularite.Text = "Le Rouge et le Noir, relu"
+                     Repondre(DialogResult.OK)
+                     accueil.SaveEnregistrement()
+                     Attendre()
+                     Assert.Equal({"Erreur"}, TitresRepondus())
+                     Assert.Equal("Le Rouge et le Noir", Fiches(accueil, "livres demo").Rows(0)("Particularite"))
                  End Sub)
     End Sub
 

@@ -113,7 +113,7 @@ Public Class ImportTests
                          {"amazon/livre.html", Encoding.UTF8.GetBytes("<html><head><title>Amazon.fr - Vingt mille lieues sous les mers</title></head><body>" &
                             "<span id=""productTitle"" class=""a-size-large"">Vingt mille lieues sous les mers</span>" &
                             "<a href=""/s?field-author=Jules Verne&amp;search-alias=books"">Jules Verne</a>" &
-                            "<div id=""detailBullets_feature_div""><ul><li>ISBN-13 : 978-2253006329</li></ul></div>" &
+                            "<div id=""detailBullets_feature_div""><ul><li>Éditeur : ? Le Livre de Poche (3 janvier 2000)</li><li>ISBN-13 : 978-2253006329</li></ul></div>" &
                             New String(" "c, 2000) & "</body></html>")}}
                      Dim fiche As DataRow
                      Using site As New Serveur(pages)
@@ -122,6 +122,7 @@ Public Class ImportTests
                      Assert.Equal("Vingt mille lieues sous les mers", fiche("Particularite"))
                      Assert.Equal("9782253006329", fiche("Classeur"))
                      Assert.Equal("Jules Verne", fiche("Pays"))
+                     Assert.Equal("Le Livre de Poche", fiche("Categorie"))
                  End Sub)
     End Sub
 End Class

@@ -159,6 +159,21 @@ Public Module Programme
         minuterie.Start()
     End Sub
 
+    ''' <summary>The titles of the windows answered so far in this test, in the order they were answered.</summary>
+    Public Function TitresRepondus() As String()
+        Return Repondues.Select(Function(f) f.Text).ToArray()
+    End Function
+
+    ''' <summary>A rule of the database that refuses each change of that kind on Monnaie, as a locked file would ("INSERT" or "UPDATE").</summary>
+    Public Sub RefuserLesEcritures(accueil As Welvivia.Accueil, quoi As String)
+        Dim connexion = accueil.MonnaieTableAdapter.Connection
+        Dim commande = connexion.CreateCommand()
+        commande.CommandText = "CREATE TRIGGER refus" & quoi & " BEFORE " & quoi & " ON Monnaie BEGIN SELECT RAISE(ABORT, 'base verrouillée'); END"
+        connexion.Open()
+        commande.ExecuteNonQuery()
+        connexion.Close()
+    End Sub
+
     Private Function Controles(parent As Control) As IEnumerable(Of Control)
         Return parent.Controls.Cast(Of Control)().Concat(parent.Controls.Cast(Of Control)().SelectMany(Function(c) Controles(c)))
     End Function

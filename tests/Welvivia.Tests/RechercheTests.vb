@@ -102,6 +102,12 @@ Public Class RechercheTests
                      accueil.FiltresCumulatifsToolStripMenuItem.PerformClick()
                      Assert.Equal(5, Titres(accueil).Length)
                      Assert.Equal({"3", "3"}, accueil.MonnaieBindingSource.List.Cast(Of DataRowView)().Where(Function(r) CStr(r("Particularite")) = "Germinal").Select(Function(r) CStr(r("Qtite"))).ToArray())
+                     ' A copy that the database refuses is not announced as made.
+                     RefuserLesEcritures(accueil, "INSERT")
+                     Repondre(DialogResult.Yes, DialogResult.OK)
+                     accueil.DupliquerTSMenu.PerformClick()
+                     Attendre()
+                     Assert.Equal("Erreur", TitresRepondus().Last())
                  End Sub)
     End Sub
 End Class
