@@ -163,6 +163,7 @@ Partial Public Class Accueil
         Catch ex As Exception
             ValeurExistante = True
         End Try
+        CNX.Close()
     End Function
 
     ''' <summary>

@@ -54,8 +54,9 @@ Partial Class Accueil
         _indicesRetires.Clear()
         Remaniement(True)
         Try
+            ' The first row left is the first of the list once the others are deleted.
             Dim restante As Object = MonnaieBindingSource.List.Cast(Of DataRowView)().FirstOrDefault(Function(v) Not aSupprimer.Contains(v))
-            MonnaieBindingSource.Position = If(restante Is Nothing, -1, MonnaieBindingSource.IndexOf(restante))
+            MonnaieBindingSource.Position = If(restante Is Nothing, -1, 0)
             MonnaieBindingSource.RaiseListChangedEvents = False
             For Each v As DataRowView In aSupprimer
                 v.Delete()

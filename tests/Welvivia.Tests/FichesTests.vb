@@ -58,6 +58,11 @@ Public Class FichesTests
                      Dim restes = Fiches(accueil, "livres demo")
                      Assert.Equal({"A", "C"}, restes.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Particularite"))).OrderBy(Function(t) t).ToArray())
                      Assert.Equal(3, accueil.SequenceTableAdapter.MaxSeq("livres demo").Value)
+                     ' The first row, before the one left.
+                     accueil.MonnaieDataGridView.CurrentCell = accueil.MonnaieDataGridView.Rows(0).Cells("Titre")
+                     Repondre(DialogResult.Yes)
+                     accueil.BindingNavigatorDeleteItem.PerformClick()
+                     Assert.Equal("C", Fiches(accueil, "livres demo").Rows.Cast(Of DataRow).Single()("Particularite"))
                  End Sub)
     End Sub
 
