@@ -54,9 +54,8 @@ Partial Class Accueil
         _indicesRetires.Clear()
         Remaniement(True)
         Try
-            ' The first row left is the first of the list once the others are deleted.
-            Dim restante As Object = MonnaieBindingSource.List.Cast(Of DataRowView)().FirstOrDefault(Function(v) Not aSupprimer.Contains(v))
-            MonnaieBindingSource.Position = If(restante Is Nothing, -1, 0)
+            ' When a row is left, the first one left is the first of the list once the others are deleted.
+            MonnaieBindingSource.Position = If(aSupprimer.Count < MonnaieBindingSource.Count, 0, -1)
             MonnaieBindingSource.RaiseListChangedEvents = False
             For Each v As DataRowView In aSupprimer
                 v.Delete()
