@@ -230,11 +230,11 @@ Partial Public Class Accueil
         LibellePersonnalise()
 
         'criteres pour les mises à taille des fenetres
-        SCALEFACTORX = CType(((CType(29, Double) / PictureSite.Width) * Screen.PrimaryScreen.Bounds.Width) / 1024, Single)
+        SCALEFACTORX = 29 / PictureSite.Width * Screen.PrimaryScreen.Bounds.Width / 1024
         ' With a screen 1920 wide and PictureSite.Width 29, this gives 1.875, capped to 1.25. X
         ' has no lower bound, so it can drop below 1.
         If SCALEFACTORX > 1.25 Then SCALEFACTORX = 1.25
-        SCALEFACTORY = CType(((CType(29, Double) / PictureSite.Height) * Screen.PrimaryScreen.Bounds.Height) / 780, Single)
+        SCALEFACTORY = 29 / PictureSite.Height * Screen.PrimaryScreen.Bounds.Height / 780
         If SCALEFACTORY > 1.075 Then SCALEFACTORY = 1.075
 
         ' Y is kept between 1 and 1.075. For example, a height of 768 with PictureSite.Height 29
@@ -275,7 +275,7 @@ Partial Public Class Accueil
 
         ' The large font is used only above 1530×950 and when the form, widened by 4%, still fits
         ' the scaled working area.
-        If RX > 1530 And RY > 950 And Me.Width * CType(1.04, Double) < (Screen.PrimaryScreen.WorkingArea.Width * CInt(29) / PictureSite.Width) Then
+        If RX > 1530 And RY > 950 And Me.Width * 1.04 < Screen.PrimaryScreen.WorkingArea.Width * 29 / PictureSite.Width Then
             POLICE = "grand"
         Else
             POLICE = "Petit"
@@ -317,9 +317,9 @@ Partial Public Class Accueil
         End If
         ' RY is divided by 1.0909 with the large font. For example, 1080 gives 990, so the
         ' coefficient is 0.95; with the small font 1080 gives 1. The three ranges cover every RY.
-        If RY / CType(DecalageVRY, Double) < 750 Then COEFVERTICAL = 0.9
-        If RY / CType(DecalageVRY, Double) >= 750 And RY / CType(DecalageVRY, Double) < 1000 Then COEFVERTICAL = 0.95
-        If RY / CType(DecalageVRY, Double) >= 1000 Then COEFVERTICAL = 1
+        If RY / DecalageVRY < 750 Then COEFVERTICAL = 0.9
+        If RY / DecalageVRY >= 750 And RY / DecalageVRY < 1000 Then COEFVERTICAL = 0.95
+        If RY / DecalageVRY >= 1000 Then COEFVERTICAL = 1
         ' Top and Height of every control are scaled; GroupBoxJoursPret keeps its height.
         If COEFVERTICAL < 1 Then
             For Each c In Me.Controls
@@ -367,11 +367,11 @@ Partial Public Class Accueil
         Dim Hauteur As Integer
         Dim Largeur As Integer
 
-        Dim Bords As Integer = BtAvers.Left + BtAvers.Width - CType(2, Single) * SCALEFACTORX
+        Dim Bords As Integer = BtAvers.Left + BtAvers.Width - 2 * SCALEFACTORX
         Dim Bordg As Integer = Me.PaysComboBox.Left
         Dim Hauth As Integer = Me.BtAvers.Top
         Dim Hautb As Integer = Me.txtboxPoid.Top
-        Dim Decal As Integer = CType(22, Single) * SCALEFACTORX
+        Dim Decal As Integer = 22 * SCALEFACTORX
         Largeur = Bordg - Bords - 2 * Decal
         Dim DecalV As Integer = Me.BtAvers.Top - (Me.IDTextBox.Top + Me.IDTextBox.Height)
         Hauteur = Hautb - DecalV - Hauth
