@@ -218,7 +218,7 @@ Partial Public Class Accueil
             TextBoxWelviviaCourante.Left = -600
         End If
         If RX < 800 Or RY < 590 Then
-            MsgBox("Votre résolution d'écran est de " & RX & "*" & RY & Chr(13) & Chr(10) &
+            MsgBox("Votre résolution d'écran est de " & RX & "*" & RY & vbCrLf &
                    "Pour une bonne utilisation du logiciel il est conseillé d'utiliser une résolution d'au moins 900 x 600 en taille de police normale (96 ppp).")
         End If
         If RX <= 1024 And RY <= 768 Then
@@ -361,7 +361,7 @@ Partial Public Class Accueil
 
         TsUserConnecte.Text = "        "
 
-        Rresize()
+        Redimensionner()
 
         ' These buttons are matched to the combo height so they line up beside the lists.
         Dim hc As Integer = PaysComboBox.Height

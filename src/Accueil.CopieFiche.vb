@@ -513,8 +513,7 @@ Partial Public Class Accueil
             ' A batch of more than 250 records adds a warning about the duration to the
             ' confirmation message.
             If KA_LIGN > 250 Then MESS = vbCrLf & vbCrLf & "La copie de " & KA_LIGN.ToString & " fiches peut prendre plusieurs minutes"
-            Dim r As String = MsgBox("Confirmez-vous la duplication des " & KA_LIGN.ToString & " fiches sélectionnées ?" & MESS, MsgBoxStyle.YesNo, "DUPLICATION DE  " & KA_LIGN.ToString & "  FICHES")
-            If r = vbNo Then Exit Sub
+            If MsgBox("Confirmez-vous la duplication des " & KA_LIGN.ToString & " fiches sélectionnées ?" & MESS, MsgBoxStyle.YesNo, "DUPLICATION DE  " & KA_LIGN.ToString & "  FICHES") = vbNo Then Exit Sub
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         End If
 

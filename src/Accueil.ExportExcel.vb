@@ -99,9 +99,9 @@ Partial Public Class Accueil
         Pays.ShowDialog()
     End Sub
     Private Sub Accueil_Resize(sender As Object, e As EventArgs) Handles Me.Resize
-        Rresize()
+        Redimensionner()
     End Sub
-    Sub Rresize()
+    Sub Redimensionner()
         '------------------------------------
         LARGEUR_REF = PictureSite.Width
         HAUTEUR_REF = PictureSite.Height

@@ -195,7 +195,7 @@ Partial Public Class Accueil
             End If
         End If
     End Sub
-    Private Sub Button4_Click_2(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonEditer.Click
+    Private Sub ButtonEditer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonEditer.Click
         ' "+" means the link is shown, so a click switches to the edit box. "-" switches back to
         ' the link.
         If ButtonEditer.Text = "+" Then
@@ -482,8 +482,7 @@ Private Sub Button4_Click_3(ByVal sender As System.Object, ByVal e As System.Eve
     If action = "Prêter" Then
         Preter.ShowDialog()
     ElseIf action = "Retour prêt" Then
-        Dim resultat As String = MsgBox("Confirmez-vous le retour du livre " & UCase(TextBoxParticularite.Text) & vbCrLf & "par l'emprunteur " & UCase(DevisesComboBox.Text) & " ?", MsgBoxStyle.YesNo, "Confirmation de retour")
-        If resultat = vbYes Then
+        If MsgBox("Confirmez-vous le retour du livre " & UCase(TextBoxParticularite.Text) & vbCrLf & "par l'emprunteur " & UCase(DevisesComboBox.Text) & " ?", MsgBoxStyle.YesNo, "Confirmation de retour") = vbYes Then
             ' Unchecking the box also switches the button and menu captions back to "Prêter"
             ' through its CheckedChanged handler.
             CheckBoxPrétéCaché.Checked = False

@@ -362,7 +362,7 @@ Partial Public Class Accueil
             End If
         End If
     End Sub
-    Private Sub Button1_Click_3(sender As Object, e As EventArgs) Handles BtAvers.Click
+    Private Sub BtAvers_Click_1(sender As Object, e As EventArgs) Handles BtAvers.Click
         Dim monimage As Bitmap
         Dim CritRedim As Single
         Dim hl As Single
@@ -477,8 +477,7 @@ Partial Public Class Accueil
     End Sub
 
     Private Sub Button_Sup_Image_Click(sender As Object, e As EventArgs) Handles Button_Sup_Image.Click
-        Dim cfu As String = MsgBox("Confirmez-vous la suppression de l'image ?  ", MsgBoxStyle.YesNo, "Confirmation")
-        If cfu = 6 Then
+        If MsgBox("Confirmez-vous la suppression de l'image ?  ", MsgBoxStyle.YesNo, "Confirmation") = vbYes Then
             AversPictureBox.Image = Nothing
             SAVE_IMAGE = True
             SaveEnregistrement()
@@ -560,8 +559,7 @@ Partial Public Class Accueil
                 If NEW_VERSION <> "" Then
                     SaveSetting("ValvoTix", "ListItem", "PMAJ", NEW_VERSION & "-" & mois)
                     ' Button2 is the default, so Enter answers No.
-                    Dim cff As String = MessageBox.Show("Une version plus récente du logiciel est disponible." & vbCrLf & "Voulez-vous la télécharger maintenant ?", "Télécharger la dernière version", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2, 0, False)
-                    If cff = 6 Then MiseAjour.ShowDialog()
+                    If MessageBox.Show("Une version plus récente du logiciel est disponible." & vbCrLf & "Voulez-vous la télécharger maintenant ?", "Télécharger la dernière version", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2, 0, False) = DialogResult.Yes Then MiseAjour.ShowDialog()
                 End If
             End If
         End If

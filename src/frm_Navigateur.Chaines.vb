@@ -220,8 +220,8 @@ Partial Public Class frm_Navigateur
 			strStringToDecode = System.Text.RegularExpressions.Regex.Replace(strStringToDecode, "%7A", "z")
 			' Both LF and CR become LF followed by CR. An encoded CRLF "%0D%0A" therefore turns
 			' into four characters.
-			strStringToDecode = System.Text.RegularExpressions.Regex.Replace(strStringToDecode, "%0A", Chr(10) & Chr(13))
-			strStringToDecode = System.Text.RegularExpressions.Regex.Replace(strStringToDecode, "%0D", Chr(10) & Chr(13))
+			strStringToDecode = System.Text.RegularExpressions.Regex.Replace(strStringToDecode, "%0A", vbLf & vbCr)
+			strStringToDecode = System.Text.RegularExpressions.Regex.Replace(strStringToDecode, "%0D", vbLf & vbCr)
 
 			' Any run of 8, 7 or 6 encoded bytes still left is deleted. Because the known
 			' characters were mapped above, a run like "%C3%A9%C3%A8%C3%AA" is gone before this
@@ -279,7 +279,7 @@ Partial Public Class frm_Navigateur
 			s = Mid(st, i, 1)
 			' Chr(160) follows the system ANSI code page; under Windows-1252 it is the no-break
 			' space.
-			If s = Chr(160) Or s = Chr(32) Or s = Chr(10) Or s = Chr(13) Or s = Chr(9) Then
+			If s = Chr(160) Or s = " " Or s = vbLf Or s = vbCr Or s = vbTab Then
 				stfin = Mid(stfin, 2, stfin.Length - 1)
 			Else
 				Exit For
@@ -289,7 +289,7 @@ Partial Public Class frm_Navigateur
 		' blanks were removed. An all-blank string is already "" here, and the loop does not run.
 		For i As Integer = stfin.Length To 1 Step -1
 			s = Mid(stfin, i, 1)
-			If s = Chr(160) Or s = Chr(32) Or s = Chr(10) Or s = Chr(13) Or s = Chr(9) Then
+			If s = Chr(160) Or s = " " Or s = vbLf Or s = vbCr Or s = vbTab Then
 				stfin = Mid(stfin, 1, stfin.Length - 1)
 			Else
 				Exit For

@@ -93,7 +93,7 @@ Partial Public Class frm_Navigateur
     Public Function Trim2(st As String) As String
         If st IsNot Nothing Then
             ' Tabs are removed everywhere, not only at the ends.
-            Trim2 = st.Replace(Chr(9), "") 'TAB 09
+            Trim2 = st.Replace(vbTab, "")
             ' Done before Trim so non-breaking spaces at the ends are trimmed too.
             Trim2 = Trim2.Replace(Chr(160), " ")
             Trim2 = Trim(Trim2)
