@@ -5,7 +5,6 @@ Imports System.Runtime.InteropServices
 Imports System.Runtime.InteropServices.ComTypes
 Imports System.Data.OleDb
 Imports Microsoft.Office.Interop
-Imports Welvivia.GlobalStuff
 Imports VB = Microsoft.VisualBasic
 Imports Newtonsoft.Json
 

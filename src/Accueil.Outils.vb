@@ -1,4 +1,3 @@
-Imports Microsoft.Vbe.Interop
 Imports System.IO
 Imports System.Net
 Imports System.Drawing.Imaging
