@@ -552,7 +552,7 @@ Partial Public Class frm_Navigateur
             Dim i_CHAINE_FIN As Integer
             Dim Occur As Integer
             Dim start As Integer
-            Dim flag As Boolean = False ' Flag permettant de savoir si un auteur a déjà été ajouté à la liste
+            Dim AuteurDejaAjoute As Boolean = False ' Permet de savoir si un auteur a déjà été ajouté à la liste
 
             Try
                 If i_CHAINE_DEBUT > 0 Then
@@ -584,7 +584,7 @@ Partial Public Class frm_Navigateur
                         End If
                     Next
 
-                    'Etape 4 : Création d'un String contenant chaque auteur séparé par une virgule
+                    'Création d'un String contenant chaque auteur séparé par une virgule
                     Auteur = Tauteur(1)
 
                     ' Joins the names in page order, dropping case-insensitive duplicates and
@@ -592,17 +592,17 @@ Partial Public Class frm_Navigateur
                     For s1 = 2 To i_CHAINE_DEBUT
                         For s2 = 1 To s1 - 1
                             If LCase(Tauteur(s2)) = LCase(Tauteur(s1)) Then
-                                flag = True
+                                AuteurDejaAjoute = True
                             End If
                         Next
 
-                        If flag = False Then
+                        If AuteurDejaAjoute = False Then
                             If Tauteur(s1) <> "" Then
                                 Auteur = Auteur + ", " + Tauteur(s1)
                             End If
                         End If
 
-                        flag = False
+                        AuteurDejaAjoute = False
                     Next
                     Dim chaineDecodee As String = DecodeString(Auteur)
                     ' If "%XX" sequences remain after DecodeString, the raw string is URL-decoded
