@@ -1,5 +1,4 @@
 Partial Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Friend WithEvents Label16 As Label
     Friend WithEvents AdministrationDesDonnéesToolStripMenuItem As ToolStripMenuItem

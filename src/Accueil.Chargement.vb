@@ -1,7 +1,6 @@
 Imports System.IO
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Runs on every activation. Each lookup list is reloaded only when another form has set its

@@ -1,5 +1,4 @@
 Partial Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Friend WithEvents Auteur As DataGridViewTextBoxColumn
     Friend WithEvents Editeur As DataGridViewTextBoxColumn

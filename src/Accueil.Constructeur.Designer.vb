@@ -1,5 +1,4 @@
 Partial Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Friend WithEvents ToolStripButton8 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStripButton9 As System.Windows.Forms.ToolStripButton

@@ -6,7 +6,6 @@ Imports Newtonsoft.Json
 Imports Microsoft.Web.WebView2.Core
 Imports Microsoft.Office.Interop
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Private Sub ValeurFacialeTextBox_KeyPress(sender As System.Object, e As System.Windows.Forms.KeyPressEventArgs)
 

@@ -1,5 +1,4 @@
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Startup order is splash, preparation, then the home window. ShowDialog blocks until the home

@@ -1,5 +1,4 @@
 Partial Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Friend WithEvents MsQuitter As System.Windows.Forms.MenuStrip
     Friend WithEvents FichierToolStripMenuItem As ToolStripMenuItem

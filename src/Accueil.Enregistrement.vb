@@ -6,7 +6,6 @@ Imports System.Data.SqlClient
 Imports System.ComponentModel
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
 
     ''' <summary>

@@ -1,5 +1,4 @@
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Private Sub ToutRenuméroterToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ToutRenuméroterToolStripMenuItem1.Click
         Renumerotation.ShowDialog()

@@ -6,7 +6,6 @@ Imports System.Data.SqlClient
 Imports System.Drawing.Imaging
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Sub Showmsgpi()
         Dim Q_fin As String

@@ -7,7 +7,6 @@ Imports System.Drawing.Drawing2D
 
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Private Sub InsertImage(ByVal NUM_seq As Integer, ByVal N_welvivia As String, ByVal ImagePath As String)
 

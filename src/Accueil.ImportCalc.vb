@@ -12,7 +12,6 @@ Imports System.ComponentModel
 Imports Newtonsoft.Json
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Private Sub ImporterListeDepuisOffice()
         Dim ColTitre, ColAuteur, ColEditeur, ColGenre, ColCollection, ColTome, ColNbTome, ColResume, ColMotsCles, ColParticularite, ColAppreciation, ColNbPages, ColISBN, ColDateAcquisition, ColPrix, ColAnneeParution, ColLien, ColTitreOriginal, ColLu, ColNotes, ColAcheter, ColNbExemplaires, ColPossession, ColImage As Integer

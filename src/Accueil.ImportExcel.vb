@@ -4,7 +4,6 @@ Imports System.IO
 Imports System.Threading
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Reads the first worksheet of the chosen workbook and finds the columns from the header

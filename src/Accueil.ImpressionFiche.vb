@@ -12,7 +12,6 @@ Imports Newtonsoft.Json
 Imports Microsoft.Web.WebView2.Core
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Prints one record sheet: the cover, a title box, up to five two-column rows of fields, the

@@ -19,7 +19,6 @@ Imports System.Runtime.InteropServices
 
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
 
     Public Sub init_accueil_load()

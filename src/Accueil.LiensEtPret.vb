@@ -3,7 +3,6 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Returns True only when a new subject row was inserted, even if the refresh below fails. It

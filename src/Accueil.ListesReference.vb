@@ -9,7 +9,6 @@ Imports VB = Microsoft.VisualBasic
 Imports Newtonsoft.Json
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Public Sub definir_size_mode_image()
         ' With no image loaded the exception is ignored and SizeMode keeps its current value.

@@ -3,7 +3,6 @@ Imports System.Text.RegularExpressions
 Imports System.Drawing.Imaging
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
 #Region "compte doublons"
 

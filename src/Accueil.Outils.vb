@@ -14,7 +14,6 @@ Imports Newtonsoft.Json.Linq
 Imports System.Globalization
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Clears RECHARGER_PAYS so this list is not reloaded again until the flag is set anew.

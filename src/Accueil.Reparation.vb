@@ -8,7 +8,6 @@ Imports Microsoft.Win32
 Imports Microsoft.Web.WebView2
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Function ControlEvalTropdeFiches() As Boolean
         ' -------------------------------------------

@@ -7,7 +7,6 @@ Imports System.Runtime.InteropServices
 Imports System.IO.Compression
 
 Partial Public Class Accueil
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Returns the Avers bytes of the first Monnaie row whose Seq, Particularite and COL_TYPE match

@@ -7,7 +7,6 @@ Imports Newtonsoft.Json.Linq
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Accueil
-    Inherits System.Windows.Forms.Form
 
     Private components As System.ComponentModel.IContainer
 

@@ -1,5 +1,4 @@
 Partial Public Class frm_Navigateur
-	Inherits System.Windows.Forms.Form
 
 	''' <summary>
 	''' Deletes every '?' character (code 63), then trims blanks at both ends. A null input gives

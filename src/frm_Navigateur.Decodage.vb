@@ -5,7 +5,6 @@ Imports Microsoft.Web.WebView2.Core
 Imports Newtonsoft.Json
 
 Partial Public Class frm_Navigateur
-    Inherits System.Windows.Forms.Form
 
 
 

@@ -9,7 +9,6 @@ Imports Newtonsoft.Json.Linq
 
 
 Partial Public Class frm_Navigateur
-    Inherits Form
 
 #Region "IMPORT AMAZON"
     ''' <summary>

@@ -11,7 +11,6 @@ Imports System.Data.OleDb
 Imports System.Security.Permissions
 
 Partial Public Class frm_Navigateur
-    Inherits System.Windows.Forms.Form
 
     ' Déclaration de la form "infos du livres" + "liste livres" pour la navigation
     Public CODE_HTML_PAGE As String

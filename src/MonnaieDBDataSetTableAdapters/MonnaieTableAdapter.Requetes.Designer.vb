@@ -4,7 +4,6 @@ Option Explicit On
 Namespace MonnaieDBDataSetTableAdapters
     
     Partial Public Class MonnaieTableAdapter
-        Inherits Global.System.ComponentModel.Component
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0"),  _
